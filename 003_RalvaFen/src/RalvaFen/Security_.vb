@@ -386,7 +386,7 @@ Namespace RalvaFen
                 SaveSetting(101, "FirmInfo_Address", SetupData.FirmInfo_Address)
                 SaveSetting(102, "FirmInfo_Phone", SetupData.FirmInfo_Phone)
                 SaveSetting(103, "FirmInfo_Fax", SetupData.FirmInfo_Fax)
-                SaveSetting(104, "SetupData.CurBranch", SetupData.CurBranch, User_id, )
+                SaveSetting(104, "CurBranch", SetupData.CurBranch, User_id, )
                 SaveSetting(105, "DepartmantName", SetupData.DepartmantName, User_id, DeptID)
                 SaveSetting(106, "Audit_1_Cr_Footer1", SetupData.Audit_1_Cr_Footer1, User_id, DeptID)
                 SaveSetting(107, "Audit_1_Cr_Footer2", SetupData.Audit_1_Cr_Footer2, User_id, DeptID)
@@ -401,7 +401,7 @@ Namespace RalvaFen
                 SaveSetting(115, "Audit_2_Deb_Footer5", SetupData.Audit_2_Deb_Footer5, User_id, DeptID)
 
                 SaveSetting(116, "RentMaxDisc", SetupData.RentMaxDisc, , DeptID)
-                SaveSetting(117, "SetupData.TimeAM_PM", SetupData.TimeAM_PM, User_id, DeptID)
+                SaveSetting(117, "TimeAM_PM", SetupData.TimeAM_PM, User_id, DeptID)
                 SaveSetting(118, "AutoMailSendLastDate", SetupData.AutoMailSendLastDate, , DeptID)
 
                 SaveSetting(119, "AllowMailSender", SetupData.AllowMailSender, , DeptID)
@@ -469,8 +469,8 @@ Namespace RalvaFen
             For i = 0 To ScreenSec.Count - 1
                 If ScreenSec(i).ScreenKey = ScreenKey Then
                     If T11.IsArabic(secUser_.User_id) Then
-                        GetFormName = ScreenSec(i).ScreenNameE
-                    Else : GetFormName = ScreenSec(i).ScreenNameA
+                        GetFormName = ScreenSec(i).ScreenNameA
+                    Else : GetFormName = ScreenSec(i).ScreenNameE
                     End If
                 End If
             Next i

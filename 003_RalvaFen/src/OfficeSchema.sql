@@ -1,0 +1,36 @@
+-- The office database: every table and column the three parts read or write.
+CREATE TABLE secUsers (User_ID INT PRIMARY KEY, User_name NVARCHAR(50), User_pass NVARCHAR(200), Parent_Id INT, wFeatures NVARCHAR(200));
+CREATE TABLE secWebUsers (User_id INT PRIMARY KEY, User_name NVARCHAR(200), User_pass NVARCHAR(200), WFeatures NVARCHAR(200),
+  Email NVARCHAR(200), PrimaryEmail NVARCHAR(200), SeconderyEmail NVARCHAR(200), Email2 NVARCHAR(200), Email3 NVARCHAR(200),
+  Expired BIT, Expire_date INT, Expires BIT);
+CREATE TABLE secwebUsersList (User_id INT, Sec_ID INT, Sec_name NVARCHAR(50), wFeatures NVARCHAR(200), User_name NVARCHAR(200),
+  PRIMARY KEY (User_id, Sec_ID));
+CREATE TABLE Settings (Setting_id INT PRIMARY KEY, Setting_name NVARCHAR(100), Setting_value NVARCHAR(500), Dept_ID INT, User_ID INT);
+CREATE TABLE Firms (Firm_id INT PRIMARY KEY, Parent_id INT, Firm_name NVARCHAR(100));
+
+CREATE TABLE AttLog (ID INTEGER PRIMARY KEY, PIN VARCHAR(50), AttTime DATETIME, Status VARCHAR(10), Verify VARCHAR(10),
+  WorkCode VARCHAR(50), Reserved1 VARCHAR(50), Reserved2 VARCHAR(50), DeviceID VARCHAR(50));
+CREATE TABLE ZKAttlog (ID INTEGER PRIMARY KEY, AttTime VARCHAR(30), DeviceID VARCHAR(50), EnrollNumber VARCHAR(50), LogDate INT,
+  logtime INT, Status VARCHAR(10), VerifyMode VARCHAR(10), WorkCode VARCHAR(50));
+CREATE TABLE Device (ID INTEGER PRIMARY KEY, DevSN VARCHAR(50), DevName VARCHAR(50), ATTLOGStamp VARCHAR(50), OPERLOGStamp VARCHAR(50),
+  ATTPHOTOStamp VARCHAR(50), ErrorDelay VARCHAR(50), Delay VARCHAR(50), TransFlag VARCHAR(100), Realtime VARCHAR(1),
+  TransInterval VARCHAR(10), TransTimes VARCHAR(60), Encrypt VARCHAR(1), LastRequestTime DATETIME, DevIP VARCHAR(50),
+  DevMac VARCHAR(50), DevFPVersion VARCHAR(50), DevFirmwareVersion VARCHAR(50), UserCount INT, AttCount INT, FpCount INT,
+  TimeZone VARCHAR(50), Timeout INT, SyncTime INT, VendorName VARCHAR(50));
+CREATE TABLE Face (ID INTEGER PRIMARY KEY, PIN VARCHAR(50), FID VARCHAR(2), Size INT, Valid VARCHAR(1), TmpStr TEXT, Version VARCHAR(10), Reserved INT);
+CREATE TABLE FPVer9 (ID INTEGER PRIMARY KEY, PIN VARCHAR(50), FID VARCHAR(2), Size INT, Valid VARCHAR(1), TmpStr TEXT, Version VARCHAR(10), Reserved INT);
+CREATE TABLE FPVer10 (ID INTEGER PRIMARY KEY, PIN VARCHAR(50), FID VARCHAR(2), Size INT, Valid VARCHAR(1), TmpStr TEXT, Version VARCHAR(10), Reserved INT);
+CREATE TABLE UserInfo (ID INTEGER PRIMARY KEY, DevSN VARCHAR(50), PIN VARCHAR(50), UserName VARCHAR(20), Passwd VARCHAR(20),
+  IDCard VARCHAR(50), Grp VARCHAR(50), TZ VARCHAR(50), Pri VARCHAR(2));
+CREATE TABLE Workcode (ID INTEGER PRIMARY KEY, workcode VARCHAR(4), workname VARCHAR(50));
+CREATE TABLE OpLog (ID INTEGER PRIMARY KEY, Operator VARCHAR(50), OpTime DATETIME, OpType VARCHAR(10), User VARCHAR(50),
+  Obj1 VARCHAR(50), Obj2 VARCHAR(50), Obj3 VARCHAR(50), Obj4 VARCHAR(50), DeviceID VARCHAR(50));
+CREATE TABLE SMS (ID INTEGER PRIMARY KEY, SMSId INT, Type INT, ValidTime INT, BeginTime DATETIME, UserID VARCHAR(50), Content VARCHAR(320));
+CREATE TABLE DeviceCmds (ID INTEGER PRIMARY KEY, DevSN VARCHAR(50), Content TEXT, CommitTime DATETIME, TransTime DATETIME,
+  ResponseTime DATETIME, ReturnValue TEXT);
+
+CREATE TABLE KJ_tblEnroll (EnrollNumber INT, EnrollNum VARCHAR(20), chkTempId BIT, txtTempId VARCHAR(20), txtUserName NVARCHAR(50),
+  chkFinger1 BIT, lstFinger1 TEXT, chkFinger2 BIT, lstFinger2 TEXT, chkManager BIT, chkCard BIT, txtCard0 VARCHAR(20),
+  txtCard1 VARCHAR(20), EnrollData BLOB);
+CREATE TABLE tblEnroll (EnrollNumber INT PRIMARY KEY, EnrollData BLOB);
+CREATE TABLE tblEnroll1 (EnrollNumber INT PRIMARY KEY, EnrollData BLOB);
