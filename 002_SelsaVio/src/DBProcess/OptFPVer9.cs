@@ -55,7 +55,7 @@ namespace SelsaVio.DBProcess
         public static List<FPVer9> Get(List<string> keys,string method)
         {
             StringBuilder strSql = new StringBuilder();
-            string ids = Tools.UnionString(keys.Select(k => CommonClass.T11.QuotedStr(k)).ToList());
+            string ids = string.Join(",", keys.Select(k => CommonClass.T11.QuotedStr(k)));
             strSql.Append("select * ");
             strSql.Append("  from FPVer9 ");
 
@@ -157,7 +157,7 @@ namespace SelsaVio.DBProcess
             StringBuilder strSql = new StringBuilder();
             strSql.Append("delete from FPVer9 ");
             // Removes every fingerprint template of each listed PIN, across all FIDs.
-            strSql.Append(string.Format("  where " + SqliteHelper.GetIntSQLFun("PIN") + " in ({0}) ", Tools.UnionString(pins.Select(p => CommonClass.T11.QuotedStr(p)).ToList())));
+            strSql.Append(string.Format("  where " + SqliteHelper.GetIntSQLFun("PIN") + " in ({0}) ", string.Join(",", pins.Select(p => CommonClass.T11.QuotedStr(p)))));
 
             return SqliteHelper.Exec_S_Access(strSql.ToString());
         }

@@ -57,7 +57,7 @@ namespace SelsaVio.DBProcess
         public static List<Face> Get(List<string> keys,string method)
         {
             StringBuilder strSql = new StringBuilder();
-            string ids = Tools.UnionString(keys.Select(k => CommonClass.T11.QuotedStr(k)).ToList());
+            string ids = string.Join(",", keys.Select(k => CommonClass.T11.QuotedStr(k)));
             strSql.Append("select * ");
             strSql.Append("  from Face ");
 
@@ -167,7 +167,7 @@ namespace SelsaVio.DBProcess
             StringBuilder strSql = new StringBuilder();
             strSql.Append("delete from Face ");
             // Removes every template of each listed PIN, whatever its FID.
-            strSql.Append(string.Format("  where "+SqliteHelper.GetIntSQLFun("PIN")+" in ({0}) ", Tools.UnionString(pins.Select(p => CommonClass.T11.QuotedStr(p)).ToList())));
+            strSql.Append(string.Format("  where "+SqliteHelper.GetIntSQLFun("PIN")+" in ({0}) ", string.Join(",", pins.Select(p => CommonClass.T11.QuotedStr(p)))));
 
             return SqliteHelper.Exec_S_Access(strSql.ToString());
         }

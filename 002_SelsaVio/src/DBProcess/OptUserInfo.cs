@@ -107,7 +107,7 @@ namespace SelsaVio.DBProcess
             }
 
             StringBuilder strSql = new StringBuilder();
-            string keys = Tools.UnionString(pins);
+            string keys = string.Join(",", pins);
             // The nine columns are listed by name here, while the parameterless Get uses select *.
             // Both read the same fields.
             strSql.Append("select ID,PIN,UserName,Passwd,IDCard,Grp,TZ,Pri,DevSN ");
