@@ -384,8 +384,9 @@ namespace SFC3KCSharpSample
                 }
                 else
                 {
+                    bool bResult = Program.GetSFC3KPC_DLL().EmptyAllData(Program.machineId);
                     lblMessage.Text = Program.GetErrorString();
-                    bool bResult = Program.EnableDevice(true);
+                    bResult = Program.EnableDevice(true);
                 }
             }
         }
@@ -705,7 +706,6 @@ namespace SFC3KCSharpSample
                 "[txtUserName]= @txtUserName , [chkFinger1]=@chkFinger1  , [lstFinger1]= @lstFinger1 ,[chkFinger2]=@chkFinger2  ,[lstFinger2]=@lstFinger2  , " +
                 "[chkManager]=@chkManager  ,[chkCard]=  @chkCard, [txtCard0]=  @txtCard0,[txtCard1]= @txtCard1 , [EnrollData]= @EnrollData  where EnrollNumber=@id ", con);
             con.Open();
-            cmd.Parameters.AddWithValue("@id", enUser.EnrollNumber);
             cmd.Parameters.AddWithValue("@EnrollNumber", enUser.EnrollNumber);
             cmd.Parameters.AddWithValue("@EnrollNum", CommonClass.T11.AsstringF(enUser.EnrollNum));
             cmd.Parameters.AddWithValue("@chkTempId", CommonClass.booleanTOSQLstring(CommonClass.T11.AsBooleanF(enUser.chkTempId)));
@@ -722,6 +722,7 @@ namespace SFC3KCSharpSample
             cmd.Parameters.AddWithValue("@txtCard1", CommonClass.T11.AsstringF(enUser.txtCard1));
 
             cmd.Parameters.AddWithValue("@EnrollData", enUser.enrollDataBinary);
+            cmd.Parameters.AddWithValue("@id", enUser.EnrollNumber);
             cmd.ExecuteNonQuery();
             con.Close();
         }
@@ -805,6 +806,7 @@ namespace SFC3KCSharpSample
                         enUser.enrollDataBinary = (byte[])r["EnrollData"];
                         enUser.enrollData = EnrollData.GetFromBinary(enUser.enrollDataBinary);
                         Appytoconrols(enUser.enrollData);
+                        txtEnrollNum.Text = enUser.EnrollNumber.ToString();
                         SetEnrollDataFromconrols(ref enUser);
                         if ((CommonClass.T11.DCount("KJ_tblEnroll", "EnrollNumber=" + enUser.EnrollNumber.ToString()) > 0)) UpdatetblEnrollRow(enUser);
                         else InserttblEnrollRow(enUser);

@@ -29,6 +29,7 @@ namespace SelsaVio
         public bool fullmode;
         public int testNo;
         public System.String outPutFileName;
+        public System.String enrollFileNameList;
         public ConnType conntype;
         public String deviceId;
         public bool RunFullMode;
