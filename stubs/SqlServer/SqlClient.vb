@@ -208,30 +208,37 @@ Namespace Global.System.Data.SqlClient
         End Sub
     End Class
 
-    <SQLiteFunction(Name:="YEAR", Arguments:=1, FuncType:=FunctionType.Scalar)>
-    Friend Class YearFunction
+    ''' <summary>A part of a datetime, as SQL Server's YEAR(), MONTH() and DAY() give it.</summary>
+    Friend MustInherit Class DatePartFunction
         Inherits SQLiteFunction
+        Protected MustOverride Function Part(ByVal d As DateTime) As Integer
         Public Overrides Function Invoke(args() As Object) As Object
             If IsDBNull(args(0)) Then Return DBNull.Value
-            Return Convert.ToDateTime(args(0)).Year
+            Return Part(Convert.ToDateTime(args(0)))
+        End Function
+    End Class
+
+    <SQLiteFunction(Name:="YEAR", Arguments:=1, FuncType:=FunctionType.Scalar)>
+    Friend Class YearFunction
+        Inherits DatePartFunction
+        Protected Overrides Function Part(ByVal d As DateTime) As Integer
+            Return d.Year
         End Function
     End Class
 
     <SQLiteFunction(Name:="MONTH", Arguments:=1, FuncType:=FunctionType.Scalar)>
     Friend Class MonthFunction
-        Inherits SQLiteFunction
-        Public Overrides Function Invoke(args() As Object) As Object
-            If IsDBNull(args(0)) Then Return DBNull.Value
-            Return Convert.ToDateTime(args(0)).Month
+        Inherits DatePartFunction
+        Protected Overrides Function Part(ByVal d As DateTime) As Integer
+            Return d.Month
         End Function
     End Class
 
     <SQLiteFunction(Name:="DAY", Arguments:=1, FuncType:=FunctionType.Scalar)>
     Friend Class DayFunction
-        Inherits SQLiteFunction
-        Public Overrides Function Invoke(args() As Object) As Object
-            If IsDBNull(args(0)) Then Return DBNull.Value
-            Return Convert.ToDateTime(args(0)).Day
+        Inherits DatePartFunction
+        Protected Overrides Function Part(ByVal d As DateTime) As Integer
+            Return d.Day
         End Function
     End Class
 End Namespace
