@@ -64,6 +64,13 @@ namespace App.Tests
             return EnrollData.GetFromBinary(data);
         }
 
+        /// <summary>A click on a grid row (-1: the header), as the grid raises it.</summary>
+        private void ClickGrid(int row)
+        {
+            form.GetType().GetMethod("dataGridView2_CellMouseClick", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance)
+                .Invoke(form, new object[] { Get<DataGridView>("dataGridView2"), new DataGridViewCellMouseEventArgs(0, row, 0, 0, new MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0)) });
+        }
+
         private DataRow Row(int n)
         {
             return t.OpenRecordSet("select * from KJ_tblEnroll where EnrollNumber = " + n).Rows.Cast<DataRow>().SingleOrDefault();
@@ -215,12 +222,11 @@ namespace App.Tests
             DataGridView grid = Get<DataGridView>("dataGridView2");
             Assert.Equal(2, ((DataTable)grid.DataSource).Rows.Count);
             int row = grid.Rows.Cast<DataGridViewRow>().First(r => Convert.ToInt32(r.Cells[0].Value) == 2).Index;
-            var click = form.GetType().GetMethod("dataGridView2_CellMouseClick", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance);
-            click.Invoke(form, new object[] { grid, new DataGridViewCellMouseEventArgs(0, row, 0, 0, new MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0)) });
+            ClickGrid(row);
             Assert.Equal("2", Get<TextBox>("txtEnrollNum").Text);
             Assert.Equal("22", Get<TextBox>("txtCard0").Text);
             Assert.True(Get<CheckBox>("chkCard").Checked);
-            click.Invoke(form, new object[] { grid, new DataGridViewCellMouseEventArgs(0, -1, 0, 0, new MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0)) });
+            ClickGrid(-1);
             Assert.Equal("0", Get<TextBox>("txtEnrollNum").Text);
             Assert.False(Get<CheckBox>("chkCard").Checked);
 
@@ -261,8 +267,7 @@ namespace App.Tests
 
             DataGridView grid = Get<DataGridView>("dataGridView2");
             int row = grid.Rows.Cast<DataGridViewRow>().First(r => Convert.ToInt32(r.Cells[0].Value) == 7).Index;
-            form.GetType().GetMethod("dataGridView2_CellMouseClick", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance)
-                .Invoke(form, new object[] { grid, new DataGridViewCellMouseEventArgs(0, row, 0, 0, new MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0)) });
+            ClickGrid(row);
             using (new Answerer(new[] { "OK" })) Click(form, "button3_Click");
             Assert.Null(Row(7));
             Assert.NotNull(Row(4));
