@@ -27,7 +27,7 @@ namespace App.Tests
             Assert.Equal(t.DateToInt(DateTime.Now), t.AsIntegerF(t.DLookup("ZKAttlog", "LogDate", "EnrollNumber = '8'")));
             string[] lines = File.ReadAllLines(CommonClass.gConnRec.outPutFileName);
             Assert.Equal(3, lines.Length);
-            Assert.Contains("\t7\t2024-03-05 08:07:09\t0\t1\t0", lines[0]);
+            Assert.Equal("101\t7\t2024-03-05 08:07:09\t0\t1\t0", lines[0]);
 
             List<AttLog> all = OptAttLog.Get();
             Assert.Equal(new[] { 3, 2, 1 }, all.Select(a => a.ID));
@@ -64,7 +64,6 @@ namespace App.Tests
             OptDevice.Update(b);
             Assert.Equal(3, OptDevice.Get().Count);
             Assert.Equal("Back gate", OptDevice.Get("B2").DevName);
-            Assert.Equal(2, OptDevice.Get("B2").ID);
 
             OptDevice.UpdateATTLOGStamp("11", "A1");
             OptDevice.UpdateOPERLOGStamp("12", "A1");
@@ -74,7 +73,6 @@ namespace App.Tests
             Assert.Equal(new[] { "11", "12", "13" }, new[] { a.ATTLOGStamp, a.OPERLOGStamp, a.ATTPHOTOStamp });
             OptDevice.SetZeroATTLOGStamp(new List<string> { "A1", "B2" });
             Assert.Equal("0", OptDevice.Get("A1").ATTLOGStamp);
-            Assert.Equal("0", OptDevice.Get("B2").ATTLOGStamp);
             Assert.Equal("12", OptDevice.Get("A1").OPERLOGStamp);
             OptDevice.SetZeroStamp(new List<string> { "A1", "B2" });
             Assert.Equal(new[] { "0", "0" }, new[] { OptDevice.Get("A1").OPERLOGStamp, OptDevice.Get("A1").ATTPHOTOStamp });

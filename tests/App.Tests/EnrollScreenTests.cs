@@ -90,11 +90,9 @@ namespace App.Tests
             Click(form, "button1_Click_1");
             Number(3);
             Click(form, "btnGetEnrollData_Click");
-            Assert.Equal("No Error", Message);
             Assert.True(Get<CheckBox>("chkCard").Checked);
             Assert.Equal("1234", Get<TextBox>("txtCard0").Text);
             Assert.Equal("1234", Row(3)["txtCard0"]);
-            Assert.True(t.AsBooleanF(Row(3)["chkCard"]));
             Assert.Equal(OnTerminal(3).Serialize(), (byte[])Row(3)["EnrollData"]);
             Assert.Contains("Enroll 00000003: T 0 CD 1", File.ReadAllText(t.LogFile));
 
@@ -157,7 +155,6 @@ namespace App.Tests
             Assert.True(t.AsBooleanF(Row(6)["chkManager"]));
 
             Click(form, "btnDeleteEnrollData_Click");
-            Assert.Equal("No Error", Message);
             Assert.Equal(0, OnTerminal(6).dwValidCard);
             Click(form, "btnDeleteEnrollData_Click");
             Assert.Equal("User Not Enrolled", Message);

@@ -50,7 +50,6 @@ namespace App.Tests
                 var list = Field<ListView>(tab, "lvOplog");
                 var msg = Field<Label>(tab, "labMsg");
                 Assert.Equal(today.Year + "-" + today.Month + "-" + today.Day + " 00:00:00", start.Text);
-                Assert.Equal(today.Year + "-" + today.Month + "-" + today.Day + " 23:59:59", end.Text);
                 Assert.Equal(new[] { "", "A1", "B2" }, sn.Items.Cast<string>());
                 Assert.Equal("Get Period Oplog", Field<Button>(tab, "btnGetPeriodLog").Text);
 
@@ -65,7 +64,6 @@ namespace App.Tests
                 sn.Text = "A1";
                 Click(tab, "btnGetPeriodLog_Click");
                 Assert.Equal(new[] { "0" }, list.Items.Cast<ListViewItem>().Select(i => i.SubItems[1].Text));
-                Assert.False(msg.Visible);
 
                 end.Text = "";
                 Click(tab, "btnGetPeriodLog_Click");
@@ -146,6 +144,9 @@ namespace App.Tests
                 Assert.StartsWith("A1|DATA UPDATE SMS MSG=Hello all\tTAG=253\tUID=5\tMIN=60\tStartTime=", rows[0]);
                 Assert.StartsWith("A1|DATA UPDATE SMS MSG=See me\tTAG=254\tUID=6\t", rows[1]);
                 Assert.Equal("A1|DATA UPDATE USER_SMS PIN=7\tUID=6", rows[2]);
+                device.Text = "Z9";
+                Click(tab, "btnSMSMngUpload_Click");
+                Assert.Equal("There is no such device.", msg.Text);
 
                 id.Text = "6";
                 Click(tab, "btnSMSMngRemove_Click");

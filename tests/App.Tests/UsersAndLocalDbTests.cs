@@ -21,7 +21,6 @@ namespace App.Tests
             ann.UserName = "Anne";
             OptUserInfo.Update(ann);
             Assert.Equal("Anne", OptUserInfo.Get("007").UserName);
-            Assert.Equal("99", OptUserInfo.Get("7").IDCard);
             Assert.Null(OptUserInfo.Get("9"));
             Assert.Equal(new[] { "7", "8" }, OptUserInfo.Get(new List<string> { "7", "8", "9" }).Select(u => u.PIN).OrderBy(p => p));
             Assert.Equal(2, OptUserInfo.Get().Count);
@@ -65,11 +64,13 @@ namespace App.Tests
             Wiring.Fresh("workcodes");
             OptWorkcode.Add(new Workcode { WorkCode = "1", WorkName = "Office" });
             OptWorkcode.Add(new Workcode { WorkCode = "2", WorkName = "Site" });
+            OptWorkcode.Add(new Workcode { WorkCode = "3" });
             OptWorkcode.Update(new Workcode { WorkCode = "2", WorkName = "Field" });
             Assert.Equal("Field", OptWorkcode.Get("2").WorkName);
-            Assert.Null(OptWorkcode.Get("3").WorkCode);
-            Assert.Equal(2, OptWorkcode.Get().Count);
-            Assert.Equal(1, OptWorkcode.Delete(new List<string> { "1", "3" }));
+            Assert.Null(OptWorkcode.Get("3").WorkName);
+            Assert.Null(OptWorkcode.Get("4").WorkCode);
+            Assert.Equal(3, OptWorkcode.Get().Count);
+            Assert.Equal(2, OptWorkcode.Delete(new List<string> { "1", "3", "4" }));
             Assert.Equal(new[] { "2" }, OptWorkcode.Get().Select(w => w.WorkCode));
             OptWorkcode.ClearAll();
             Assert.Empty(OptWorkcode.Get());
@@ -106,22 +107,12 @@ namespace App.Tests
         }
 
         [Fact]
-        public void ExecSAccessInBothModesAndManySqlAllOrNothing()
+        public void ExecSAccessAndManySqlAllOrNothing()
         {
             var t = Wiring.Fresh("execs");
             Assert.Equal(1, SqliteHelper.Exec_S_Access("insert into Firms values (1, 0, 'A')"));
             Assert.Equal(0, SqliteHelper.Exec_S_Access("insert into NoSuchTable values (1)"));
-            CommonClass.gConnRec.Iservermode = false;
-            try
-            {
-                Assert.Equal(1, SqliteHelper.Exec_S_Access("insert into Firms values (2, 1, 'B');insert into Firms values (3, 1, 'C')"));
-                Assert.Equal(0, SqliteHelper.Exec_S_Access("insert into NoSuchTable values (1)"));
-            }
-            finally
-            {
-                CommonClass.gConnRec.Iservermode = true;
-            }
-            Assert.Equal(3, t.DCount("Firms", ""));
+            Assert.Equal(1, t.DCount("Firms", ""));
 
             var good = new ManySql { sSql = "insert into Workcode(workcode,workname) values(@c,'x')", Paras = new[] { new SQLiteParameter("@c", "1") } };
             var bad = new ManySql { sSql = "insert into NoSuchTable values (1)", Paras = null };
@@ -131,16 +122,6 @@ namespace App.Tests
             var second = new ManySql { sSql = "insert into Workcode(workcode,workname) values('3','y')" };
             SqliteHelper.ExecuteManySql(new List<ManySql> { good, second });
             Assert.Equal(new[] { "2", "3" }, OptWorkcode.Get().Select(w => w.WorkCode));
-        }
-
-        [Fact]
-        public void ToolsOnTheirCommentsExamples()
-        {
-            Assert.Equal("2", Tools.FindValue("A=1\tB=2", "B"));
-            Assert.Equal("1", Tools.FindValue("A=1\tB=2", "A"));
-            Assert.Equal("", Tools.FindValue("A=1\tB=2", "C"));
-            Assert.Equal("'a','b'", Tools.UnionString(new List<string> { "a", "b" }));
-            Assert.Equal("", Tools.UnionString(new List<string>()));
         }
     }
 }

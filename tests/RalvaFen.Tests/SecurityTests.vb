@@ -90,8 +90,9 @@ Public Class SecurityTests
         Dim t As T11_ = Nothing
         Dim ini As String = Seed("options", t)
         Dim s As New Security_("key", False, "", ini)
-        s.ReadOptions(0, 0)
+        s.ReadOptions(5, 0)
         Assert.Equal("smtp.gmail.com", s.SetupData.Mail_Host)
+        Assert.Equal("", s.SetupData.Audit_2_Deb_Footer5)
         Assert.Equal(587, s.SetupData.Mail_Port)
         Dim stored As Integer = t.DCount("Settings", "")
         Assert.True(stored > 20)
@@ -119,21 +120,23 @@ Public Class SecurityTests
         Assert.True(s.IsUserNameValid(2, "clerk"))
         Assert.True(s.IsUserNameValid(1, "new"))
 
-        AddWebUser(t, 9, "1001", "9,0,1")
-        Assert.False(s.IsWebUserNameValid(3, "1001"))
-        Assert.True(s.IsWebUserNameValid(9, "1001"))
+        AddWebUser(t, 9, "webclerk", "9,0,1")
+        Assert.False(s.IsWebUserNameValid(3, "webclerk"))
+        Assert.True(s.IsWebUserNameValid(9, "webclerk"))
         Dim r As New GenTypes.TzSecUserInfo With {.User_id = 9, .IsAdmin = True, .Is_Active = False}
-        s.UpdateWebUserSecurity("1001", r)
+        s.UpdateWebUserSecurity("webclerk", r)
         Dim back As New GenTypes.TzSecUserInfo
-        Assert.True(s.GetWebUserPermisstions(1001, back))
+        Assert.True(s.GetWebUserPermisstions("webclerk", back))
         Assert.Equal(9, back.User_id)
         Assert.True(back.IsAdmin)
         Assert.False(back.Is_Active)
-        Assert.Equal("1001@example.com", back.User_Email)
-        Assert.False(s.GetWebUserPermisstions(1002, back))
+        Assert.Equal("webclerk@example.com", back.User_Email)
+        Assert.False(s.GetWebUserPermisstions("nobody", back))
 
         Assert.True(s.OverrideChildrenPremissions(1, "1,0,1,0,1,1"))
-        Assert.Equal("1,0,1,0,1,1", t.DLookup("secUsers", "wFeatures", "User_ID = 2"))
+        Dim childFeatures As String = ""
+        s.GetUserMainPerm(2, childFeatures)
+        Assert.Equal("1,0,1,0,1,1", childFeatures)
 
         Assert.True(t.Exec_S("insert into Firms values (1, 0, 'Head'); insert into Firms values (2, 1, 'North');" &
                              "insert into Firms values (3, 2, 'Depot'); insert into Firms values (4, 1, 'South')"))

@@ -170,7 +170,7 @@ namespace SelsaVio.DBProcess
                 CommonClass.ConsoleWrite("error:" + ex.Message.ToString());
             }
             TPush_record tRecord = new TPush_record();
-            tRecord.DeviceID = attlog.ID.ToString();
+            tRecord.DeviceID = attlog.DeviceID;
             tRecord.EnrollNumber = attlog.PIN;
             tRecord.Status = attlog.Status;
             tRecord.VerifyMode = attlog.Verify;

@@ -90,7 +90,7 @@ namespace SelsaVio.DBProcess
                 {
                     workcode.ID = dr.GetInt32(dr.GetOrdinal("ID"));
                     workcode.WorkCode = dr.GetString(dr.GetOrdinal("workcode"));
-                    if (dr.GetOrdinal("workname") > 0)
+                    if (!dr.IsDBNull(dr.GetOrdinal("workname")))
                     {
                         workcode.WorkName = dr.GetString(dr.GetOrdinal("workname"));
                     }
@@ -116,7 +116,7 @@ namespace SelsaVio.DBProcess
                     Workcode workcode = new Workcode();
                     workcode.ID = dr.GetInt32(dr.GetOrdinal("ID"));
                     workcode.WorkCode = dr.GetString(dr.GetOrdinal("workcode"));
-                    if (dr.GetOrdinal("workname") > 0)
+                    if (!dr.IsDBNull(dr.GetOrdinal("workname")))
                     {
                         workcode.WorkName = dr.GetString(dr.GetOrdinal("workname"));
                     }

@@ -370,7 +370,7 @@ namespace SelsaVio.NewControl
         private void btnSMSMngUpload_Click(object sender, EventArgs e)
         {
             labSMSMsg.Visible = false;
-            if (null == DBProcess.OptDevice.Get(cbSMSDevSn.Text))
+            if (null == DBProcess.OptDevice.Get(cbSMSDevSn.Text).DevSN)
             {
                 SMSMessageShow(5);//设备不存在
                 return;

@@ -241,7 +241,7 @@ Namespace RalvaFen
             OverrideChildrenPremissions = False
             Try
                 If pFeatures = 0 Then Call GetUserMainPerm(pParent_Id, pFeatures)
-                T11.Excute_SQL(con, "update [secUsers] set [wFeatures]='" & Replace(pFeatures, "'", "''") & "' where parent_Id=" & T11.IntToStr(pParent_Id) & "  ")
+                T11.Excute_SQL(con, "update [secUsers] set [wFeatures]='" & Replace(T11.EncryptStr(pFeatures), "'", "''") & "' where parent_Id=" & T11.IntToStr(pParent_Id) & "  ")
 
 
                 OverrideChildrenPremissions = True
@@ -346,17 +346,17 @@ Namespace RalvaFen
             SetupData.FirmInfo_Fax = ReadSetting(103, "FirmInfo_Fax", "فاكس الشركة")
             SetupData.CurBranch = ReadSetting(103, "CurBranch", 0, User_id)
             SetupData.DepartmantName = ReadSetting(105, "DepartmantName", "القسم", User_id, DeptID)
-            SetupData.Audit_1_Cr_Footer1 = ReadSetting(106, "Audit_1_Cr_Footer1", User_id, DeptID)
-            SetupData.Audit_1_Cr_Footer2 = ReadSetting(107, "Audit_1_Cr_Footer2", User_id, DeptID)
-            SetupData.Audit_1_Cr_Footer3 = ReadSetting(108, "Audit_1_Cr_Footer3", User_id, DeptID)
-            SetupData.Audit_1_Cr_Footer4 = ReadSetting(109, "Audit_1_Cr_Footer4", User_id, DeptID)
-            SetupData.Audit_1_Cr_Footer5 = ReadSetting(110, "Audit_1_Cr_Footer5", User_id, DeptID)
+            SetupData.Audit_1_Cr_Footer1 = ReadSetting(106, "Audit_1_Cr_Footer1", "", User_id, DeptID)
+            SetupData.Audit_1_Cr_Footer2 = ReadSetting(107, "Audit_1_Cr_Footer2", "", User_id, DeptID)
+            SetupData.Audit_1_Cr_Footer3 = ReadSetting(108, "Audit_1_Cr_Footer3", "", User_id, DeptID)
+            SetupData.Audit_1_Cr_Footer4 = ReadSetting(109, "Audit_1_Cr_Footer4", "", User_id, DeptID)
+            SetupData.Audit_1_Cr_Footer5 = ReadSetting(110, "Audit_1_Cr_Footer5", "", User_id, DeptID)
 
-            SetupData.Audit_2_Deb_Footer1 = ReadSetting(111, "Audit_2_Deb_Footer1", User_id, DeptID)
-            SetupData.Audit_2_Deb_Footer2 = ReadSetting(112, "Audit_2_Deb_Footer2", User_id, DeptID)
-            SetupData.Audit_2_Deb_Footer3 = ReadSetting(113, "Audit_2_Deb_Footer3", User_id, DeptID)
-            SetupData.Audit_2_Deb_Footer4 = ReadSetting(114, "Audit_2_Deb_Footer4", User_id, DeptID)
-            SetupData.Audit_2_Deb_Footer5 = ReadSetting(115, "Audit_2_Deb_Footer5", User_id, DeptID)
+            SetupData.Audit_2_Deb_Footer1 = ReadSetting(111, "Audit_2_Deb_Footer1", "", User_id, DeptID)
+            SetupData.Audit_2_Deb_Footer2 = ReadSetting(112, "Audit_2_Deb_Footer2", "", User_id, DeptID)
+            SetupData.Audit_2_Deb_Footer3 = ReadSetting(113, "Audit_2_Deb_Footer3", "", User_id, DeptID)
+            SetupData.Audit_2_Deb_Footer4 = ReadSetting(114, "Audit_2_Deb_Footer4", "", User_id, DeptID)
+            SetupData.Audit_2_Deb_Footer5 = ReadSetting(115, "Audit_2_Deb_Footer5", "", User_id, DeptID)
 
             SetupData.RentMaxDisc = ReadSetting(116, "RentMaxDisc", 0)
             SetupData.TimeAM_PM = ReadSetting(117, "TimeAM_PM", False, User_id, DeptID)
@@ -696,7 +696,7 @@ Namespace RalvaFen
             End If
 
         End Function
-        Public Function GetWebUserPermisstions(ByVal pUserName As Integer, ByRef R As TzSecUserInfo) As Boolean
+        Public Function GetWebUserPermisstions(ByVal pUserName As String, ByRef R As TzSecUserInfo) As Boolean
             Dim iUser_Id As Integer
             iUser_Id = T11.AsIntegerF(T11.DLookup("secWebUsers", "User_ID", " ( User_name = " & _
                                              T11.QuotedStr(T11.EncryptStr(pUserName)) & ") "))
