@@ -21,10 +21,12 @@ namespace SFC3KCSharpSample
         public static int machineId;
         private static SFC3KPC_DLL terminal;
 
-        /// <summary>The program's one ConnectionRecord, the DB layer's.</summary>
-        public static ref ConnectionRecord gConnRec
+        /// <summary>
+        /// The program's one ConnectionRecord, the DB layer's.
+        /// </summary>
+        public static ConnectionRecord gConnRec
         {
-            get { return ref CommonClass.gConnRec; }
+            get { return CommonClass.gConnRec; }
         }
 
         [STAThread]
@@ -40,10 +42,10 @@ namespace SFC3KCSharpSample
             IniFile ini = new IniFile(iniPath);
             string dir = Path.GetDirectoryName(Path.GetFullPath(iniPath));
             CommonClass.T11 = new T11_("", false, "", iniPath, false);
-            gConnRec.Iservermode = true;
-            gConnRec.ISAccess = false;
-            gConnRec.outPutFileName = Path.Combine(dir, ini.IniReadValue("Files", "TransLogFile"));
-            gConnRec.enrollFileNameList = Path.Combine(dir, ini.IniReadValue("Files", "EnrollListFile"));
+            CommonClass.gConnRec.Iservermode = true;
+            CommonClass.gConnRec.ISAccess = false;
+            CommonClass.gConnRec.outPutFileName = Path.Combine(dir, ini.IniReadValue("Files", "TransLogFile"));
+            CommonClass.gConnRec.enrollFileNameList = Path.Combine(dir, ini.IniReadValue("Files", "EnrollListFile"));
             LanguageFile = ini.IniReadValue("Files", "LanguageFile");
             machineId = CommonClass.T11.AsIntegerF(ini.IniReadValue("Terminal", "MachineNumber"));
             terminal = new SFC3KPC_DLL();
@@ -60,7 +62,9 @@ namespace SFC3KCSharpSample
             return terminal.EnableDevice(machineId, enable);
         }
 
-        /// <summary>The text of the terminal's last error code.</summary>
+        /// <summary>
+        /// The text of the terminal's last error code.
+        /// </summary>
         public static string GetErrorString()
         {
             switch (terminal.GetLastError())

@@ -2,10 +2,14 @@ using System.Windows.Forms;
 
 namespace SFC3KCSharpSample
 {
-    /// <summary>A small input box.</summary>
+    /// <summary>
+    /// A small input box.
+    /// </summary>
     static class Prompt
     {
-        /// <summary>The text typed, or "" when cancelled.</summary>
+        /// <summary>
+        /// The text typed, or "" when cancelled.
+        /// </summary>
         public static string ShowDialog(string text, string caption)
         {
             using (Form prompt = new Form())

@@ -12,9 +12,13 @@ namespace SDKHelper
 {
     public static class Constants
     {
-        /// <summary>Bytes in one fingerprint template.</summary>
+        /// <summary>
+        /// Bytes in one fingerprint template.
+        /// </summary>
         public const int FP_SIZE_COM = 64;
-        /// <summary>Eight 32-bit numbers, then the two templates.</summary>
+        /// <summary>
+        /// Eight 32-bit numbers, then the two templates.
+        /// </summary>
         public const int ENROLL_DATA_SIZE = 8 * 4 + 2 * FP_SIZE_COM;
 
         public const int ERR_NONE = 0;
@@ -22,7 +26,9 @@ namespace SDKHelper
         public const int ERR_NOT_ENROLLED = 2;
     }
 
-    /// <summary>One user's enrolment record on the terminal.</summary>
+    /// <summary>
+    /// One user's enrolment record on the terminal.
+    /// </summary>
     public class EnrollData
     {
         public int dwValidTempId;
@@ -68,7 +74,9 @@ namespace SDKHelper
         }
     }
 
-    /// <summary>The terminal. Enrol numbers run from 1 up.</summary>
+    /// <summary>
+    /// The terminal. Enrol numbers run from 1 up.
+    /// </summary>
     public class SFC3KPC_DLL
     {
         private readonly SortedDictionary<int, byte[]> records = new SortedDictionary<int, byte[]>();
@@ -110,7 +118,9 @@ namespace SDKHelper
             return true;
         }
 
-        /// <summary>A record with no temp ID, card or fingerprint removes the user.</summary>
+        /// <summary>
+        /// A record with no temp ID, card or fingerprint removes the user.
+        /// </summary>
         public bool SetEnrollData(int machineNumber, int enrollNumber, IntPtr enrollData)
         {
             if (!Check(enrollNumber)) return false;
@@ -154,14 +164,18 @@ namespace SDKHelper
             return true;
         }
 
-        /// <summary>Starts a pass over every enrolled user, in number order.</summary>
+        /// <summary>
+        /// Starts a pass over every enrolled user, in number order.
+        /// </summary>
         public bool ReadAllUserID(int machineNumber)
         {
             reading = new Queue<int>(records.Keys);
             return Result(Constants.ERR_NONE);
         }
 
-        /// <summary>The next user of the pass, or false when there is none left.</summary>
+        /// <summary>
+        /// The next user of the pass, or false when there is none left.
+        /// </summary>
         public bool GetAllUserID(int machineNumber, ref int enrollNumber, IntPtr enrollData)
         {
             if (reading.Count == 0) return false;
@@ -177,7 +191,9 @@ namespace SDKHelper
             return Result(Constants.ERR_NONE);
         }
 
-        /// <summary>Clears the enrolments and both logs; this terminal keeps no logs.</summary>
+        /// <summary>
+        /// Clears the enrolments and both logs; this terminal keeps no logs.
+        /// </summary>
         public bool EmptyAllData(int machineNumber)
         {
             return EmptyEnrollData(machineNumber);

@@ -1,7 +1,7 @@
 /* Stand-in for the two kernel32 calls of IniFile.vb (GetPrivateProfileString and
  * WritePrivateProfileString) so that DllImport("kernel32") works under Mono on Linux.
  * Strings arrive as UTF-8. Sections and keys are case-insensitive; a missing key gives the
- * default; writing replaces the key or appends it (and its section); a NULL value deletes the key. */
+ * default; writing replaces the key or appends it (and its section). */
 #include <stdio.h>
 #include <stdlib.h>
 #include <string.h>
@@ -61,7 +61,7 @@ static void find(const char *text, const char *section, const char *key,
             if (eq && s[0] != ';' && !*line_start) {
                 size_t klen;
                 const char *k = trim(s, eq, &klen);
-                if (key && same(k, klen, key)) { *line_start = p; *line_end = e; }
+                if (same(k, klen, key)) { *line_start = p; *line_end = e; }
             }
         }
         p = *e ? e + 1 : e;
@@ -71,11 +71,10 @@ static void find(const char *text, const char *section, const char *key,
 int GetPrivateProfileString(const char *section, const char *key, const char *def,
                             char *ret, int size, const char *path)
 {
-    char *text = path ? read_all(path) : NULL;
-    const char *ls, *le, *se, *v = def ? def : "";
+    char *text = read_all(path);
+    const char *ls, *le, *se, *v = def;
     size_t vlen = strlen(v);
-    if (size <= 0) { free(text); return 0; }
-    if (text && section && key) {
+    if (text) {
         find(text, section, key, &ls, &le, &se);
         if (ls) v = trim(strchr(ls, '=') + 1, le, &vlen);
     }
@@ -92,20 +91,16 @@ long WritePrivateProfileString(const char *section, const char *key, const char 
     const char *ls, *le, *se;
     size_t tlen;
     FILE *f;
-    if (!section || !key || !path) return 0;
     text = read_all(path);
     if (!text) text = calloc(1, 1);
     tlen = strlen(text);
-    out = malloc(tlen + strlen(section) + strlen(key) + (val ? strlen(val) : 0) + 16);
+    out = malloc(tlen + strlen(section) + strlen(key) + strlen(val) + 16);
     out[0] = 0;
     find(text, section, key, &ls, &le, &se);
-    if (ls) {                         /* replace or delete the key line */
+    if (ls) {                         /* replace the key line */
         strncat(out, text, (size_t)(ls - text));
-        if (val) sprintf(out + strlen(out), "%s=%s", key, val);
-        else if (*le) le++;           /* drop the line with its newline */
+        sprintf(out + strlen(out), "%s=%s", key, val);
         strcat(out, le);
-    } else if (!val) {
-        strcpy(out, text);
     } else if (se) {                  /* append to the end of the section */
         strncat(out, text, (size_t)(se - text));
         sprintf(out + strlen(out), "\n%s=%s", key, val);

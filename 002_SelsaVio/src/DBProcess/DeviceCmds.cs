@@ -7,18 +7,9 @@ namespace SelsaVio.DBProcess
     /// </summary>
     public class DeviceCmds
     {
-        private int _id;
         private string _devsn;
         private string _content;
         private DateTime _committime;
-        private DateTime _transtime;
-        private DateTime _responsetime;
-        private string _returnvalue;
-        public int ID
-        {
-            get { return _id; }
-            set { _id = value; }
-        }
         public string DevSN
         {
             get { return _devsn; }
@@ -33,21 +24,6 @@ namespace SelsaVio.DBProcess
         {
             get { return _committime; }
             set { _committime = value; }
-        }
-        public DateTime TransTime
-        {
-            get { return _transtime; }
-            set { _transtime = value; }
-        }
-        public DateTime ResponseTime
-        {
-            get { return _responsetime; }
-            set { _responsetime = value; }
-        }
-        public string ReturnValue
-        {
-            get { return _returnvalue; }
-            set { _returnvalue = value; }
         }
     }
 }

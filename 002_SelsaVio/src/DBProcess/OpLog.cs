@@ -7,21 +7,14 @@ namespace SelsaVio.DBProcess
     /// </summary>
     public class OpLog
     {
-        private int _id;
         private string _operator;
         private DateTime _optime;
         private string _optype;
-        private string _user;
         private string _obj1;
         private string _obj2;
         private string _obj3;
         private string _obj4;
         private string _deviceid;
-        public int ID
-        {
-            get { return _id; }
-            set { _id = value; }
-        }
         public string Operator
         {
             get { return _operator; }
@@ -36,11 +29,6 @@ namespace SelsaVio.DBProcess
         {
             get { return _optype; }
             set { _optype = value; }
-        }
-        public string User
-        {
-            get { return _user; }
-            set { _user = value; }
         }
         public string Obj1
         {

@@ -43,11 +43,9 @@ namespace SelsaVio.DBProcess
                 while (dr.Read())
                 {
                     OpLog oplog = new OpLog();
-                    oplog.ID = Convert.ToInt32(dr["ID"]);
                     oplog.Operator = Convert.ToString(dr["Operator"]);
                     oplog.OpTime = Convert.ToDateTime(dr["OpTime"]);
                     oplog.OpType = Convert.ToString(dr["OpType"]);
-                    oplog.User = Convert.ToString(dr["User"]);
                     oplog.Obj1 = Convert.ToString(dr["Obj1"]);
                     oplog.Obj2 = Convert.ToString(dr["Obj2"]);
                     oplog.Obj3 = Convert.ToString(dr["Obj3"]);

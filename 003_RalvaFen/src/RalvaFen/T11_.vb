@@ -12,7 +12,6 @@ Namespace RalvaFen
     ''' SqlClient. Text and number helpers never throw on Nothing or DBNull.
     ''' </summary>
     Public Class T11_
-        Public ky As String
         Private IsAccess As Boolean
         Private AccessPassword As String
         Private Ini As IniFile
@@ -20,7 +19,6 @@ Namespace RalvaFen
         Public LogFile As String
 
         Sub New(ByVal key_ As String, ByVal IsAccess_ As Boolean, ByVal AccessPassword_ As String, ByVal IniPath As String, ByVal flag As Boolean)
-            ky = key_
             IsAccess = IsAccess_
             AccessPassword = AccessPassword_
             Ini = New IniFile(IniPath)
