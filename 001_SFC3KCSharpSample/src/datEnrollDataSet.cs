@@ -39,6 +39,8 @@ namespace SFC3KCSharpSample.datEnrollDataSetTableAdapters
     /// </summary>
     class tblEnrollTableAdapter
     {
+        private const string SelectSql = "select EnrollNumber, EnrollData from tblEnroll";
+
         private OleDbConnection Connection()
         {
             return new OleDbConnection(CommonClass.T11.GetConnectionString());
@@ -51,14 +53,14 @@ namespace SFC3KCSharpSample.datEnrollDataSetTableAdapters
 
         public int Fill(datEnrollDataSet.tblEnrollDataTable table)
         {
-            using (OleDbDataAdapter adapter = new OleDbDataAdapter("select EnrollNumber, EnrollData from tblEnroll", Connection()))
+            using (OleDbDataAdapter adapter = new OleDbDataAdapter(SelectSql, Connection()))
                 return adapter.Fill(table);
         }
 
         public int Update(datEnrollDataSet.tblEnrollDataTable table)
         {
             OleDbConnection conn = Connection();
-            using (OleDbDataAdapter adapter = new OleDbDataAdapter("select EnrollNumber, EnrollData from tblEnroll", conn))
+            using (OleDbDataAdapter adapter = new OleDbDataAdapter(SelectSql, conn))
             {
                 adapter.InsertCommand = new OleDbCommand("insert into tblEnroll (EnrollNumber, EnrollData) values (?, ?)", conn);
                 adapter.InsertCommand.Parameters.AddRange(new[] { Column("EnrollNumber"), Column("EnrollData") });
