@@ -90,10 +90,11 @@ namespace SFC3KCSharpSample
 
         /// <summary>
         /// Reads one user from the terminal, mirrors the raw bytes into the database and fills the
-        /// controls. Convert.ToInt32 throws on a non-numeric enroll number.
+        /// controls. Convert.ToInt32 throws on a non-numeric enroll number, before the terminal is held.
         /// </summary>
         private void btnGetEnrollData_Click(object sender, EventArgs e)
         {
+            int nEnrollNumber = Convert.ToInt32(txtEnrollNum.Text);
             if (!Program.EnableDevice(false))
             {
                 lblMessage.Text = Program.GetErrorString();
@@ -110,7 +111,7 @@ namespace SFC3KCSharpSample
 
                 bResult = Program.GetSFC3KPC_DLL().GetEnrollData(
                     Program.machineId,
-                    Convert.ToInt32(txtEnrollNum.Text),
+                    nEnrollNumber,
                     pEnrollData);
 
                 if (bResult)
@@ -217,6 +218,7 @@ namespace SFC3KCSharpSample
 
         private void btnDeleteEnrollData_Click(object sender, EventArgs e)
         {
+            int nEnrollNumber = Convert.ToInt32(txtEnrollNum.Text);
             if (!Program.EnableDevice(false))
             {
                 lblMessage.Text = Program.GetErrorString();
@@ -225,7 +227,7 @@ namespace SFC3KCSharpSample
             {
                 bool bResult = Program.GetSFC3KPC_DLL().DeleteEnrollData(
                     Program.machineId,
-                    Convert.ToInt32(txtEnrollNum.Text));
+                    nEnrollNumber);
 
                 lblMessage.Text = Program.GetErrorString();
                 bResult = Program.EnableDevice(true);
@@ -329,14 +331,15 @@ namespace SFC3KCSharpSample
                             File.AppendAllText(Program.gConnRec.enrollFileNameList, string.Format("{0:D4}    ", nTotal) + string.Format("{0:D8}     ", nEnrollNumber) + enrollData.dwValidTempId + "     " + enrollData.dwValidCard + "     " + enrollData.dwValidFp1 + "     " + enrollData.dwValidFp2 + "     " + enrollData.dwManager + Environment.NewLine);
                             lstEnrollInfo.Items.Add(ss);
                     }
-                    bResult = Program.EnableDevice(true);
                     gchandle.Free();
                 }
+                bResult = Program.EnableDevice(true);
             }
         }
 
         private void btnModifyPrifilege_Click(object sender, EventArgs e)
         {
+            int nEnrollNumber = Convert.ToInt32(txtEnrollNum.Text);
             if (!Program.EnableDevice(false))
             {
                 lblMessage.Text = Program.GetErrorString();
@@ -345,11 +348,11 @@ namespace SFC3KCSharpSample
             {
                 bool bResult = Program.GetSFC3KPC_DLL().ModifyPrivilege(
                     Program.machineId,
-                    Convert.ToInt32(txtEnrollNum.Text),
+                    nEnrollNumber,
                     (chkManager.Checked) ? 1 : 0);
                 lblMessage.Text = Program.GetErrorString();
                 // The local manager flag follows the checkbox whatever the device call returned.
-                CommonClass.T11.Exec_S("Update [KJ_tblEnroll] Set [chkManager]=" + CommonClass.booleanTOSQLstring(CommonClass.T11.AsBooleanF(chkManager.Checked)) + " where EnrollNumber= " + Convert.ToInt32(txtEnrollNum.Text).ToString());
+                CommonClass.T11.Exec_S("Update [KJ_tblEnroll] Set [chkManager]=" + CommonClass.booleanTOSQLstring(CommonClass.T11.AsBooleanF(chkManager.Checked)) + " where EnrollNumber= " + nEnrollNumber.ToString());
                 bResult = Program.EnableDevice(true);
             }
         }
@@ -431,7 +434,10 @@ namespace SFC3KCSharpSample
                             Program.machineId, ref nEnrollNumber, pEnrollData);
 
                         if (!bResult)
+                        {
+                            gchandle.Free();
                             break;
+                        }
 
                         DataRow r;
                         // Retry loop for one user. Retry calls GetEnrollData again, Abort stops
@@ -469,6 +475,7 @@ namespace SFC3KCSharpSample
                             }
                             break;
                         }
+                        gchandle.Free();
 
                         // After an abort the loop ends at once. The typed table is then not
                         // written back, but rows already passed to SaveToDB stay in KJ_tblEnroll.
@@ -492,9 +499,8 @@ namespace SFC3KCSharpSample
                         lblMessage.Text = "GetAllUserData OK";
                     }
                     Cursor = Cursors.Default;
-
-                    bResult = Program.EnableDevice(true);
                 }
+                bResult = Program.EnableDevice(true);
             }
         }
 
@@ -520,6 +526,7 @@ namespace SFC3KCSharpSample
                 Cursor = Cursors.WaitCursor;
 
                 DataTable t = CommonClass.T11.OpenRecordSet("Select * From KJ_tblEnroll ");
+                bool aborted = false;
                 if (t != null && t.Rows.Count > 0)
                 {
                     foreach (DataRow r in t.Rows)
@@ -528,7 +535,6 @@ namespace SFC3KCSharpSample
                         // Exactly ENROLL_DATA_SIZE bytes are copied, so a stored blob shorter than
                         // that makes Array.Copy throw.
                         Array.Copy((byte[])r["EnrollData"], btmpEnrollData, Constants.ENROLL_DATA_SIZE);
-                        bool aborted = false;
                         while (true)
                         {
                             bResult = Program.GetSFC3KPC_DLL().SetEnrollData(
@@ -557,10 +563,14 @@ namespace SFC3KCSharpSample
                         Application.DoEvents();
                     }
                 }
+                gchandle.Free();
 
                 Cursor = Cursors.Default;
-                lblMessage.Text = "Waiting for saving enroll data...";
-                lblMessage.Text = "SetAllUserData OK";
+                if (!aborted)
+                {
+                    lblMessage.Text = "Waiting for saving enroll data...";
+                    lblMessage.Text = "SetAllUserData OK";
+                }
                 bResult = Program.EnableDevice(true);
             }
         }
@@ -868,7 +878,8 @@ namespace SFC3KCSharpSample
 
         /// <summary>
         /// Replaces the local row for this number by deleting and inserting, so repeated downloads
-        /// never leave two rows for one user. Every save is also logged through AddEnrollLog.
+        /// never leave two rows for one user; the stored user name is kept. Every save is also logged
+        /// through AddEnrollLog.
         /// </summary>
         private void SaveToDB(int EnrollNumber, byte[] enrollDataBinary)
         {
@@ -881,6 +892,7 @@ namespace SFC3KCSharpSample
             CommonClass.AddEnrollLog(EnrollNumber, enUser.enrollData);
             if ((CommonClass.T11.DCount("KJ_tblEnroll", "EnrollNumber=" + enUser.EnrollNumber.ToString()) > 0))
             {
+                enUser.txtUserName = CommonClass.T11.AsstringF(CommonClass.T11.DLookup("KJ_tblEnroll", "txtUserName", "EnrollNumber=" + enUser.EnrollNumber.ToString()));
                 CommonClass.T11.Exec_S("delete from KJ_tblEnroll where EnrollNumber=" + enUser.EnrollNumber.ToString());
                 InserttblEnrollRow(enUser);
             }

@@ -106,8 +106,14 @@ namespace SDKHelper
             return records.TryGetValue(enrollNumber, out data) ? data : new byte[Constants.ENROLL_DATA_SIZE];
         }
 
+        /// <summary>
+        /// False while the PC holds the terminal (EnableDevice(false)), so it takes no input of its own.
+        /// </summary>
+        public bool Enabled { get; private set; } = true;
+
         public bool EnableDevice(int machineNumber, bool enable)
         {
+            Enabled = enable;
             return Result(Constants.ERR_NONE);
         }
 

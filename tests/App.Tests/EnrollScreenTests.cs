@@ -111,6 +111,9 @@ namespace App.Tests
             Number(0);
             Click(form, "btnGetEnrollData_Click");
             Assert.Equal("Invalid Enroll Number", Message);
+            Get<TextBox>("txtEnrollNum").Text = "";
+            Assert.ThrowsAny<Exception>(() => Click(form, "btnGetEnrollData_Click"));
+            Assert.True(Program.GetSFC3KPC_DLL().Enabled);
 
             Number(5);
             Get<CheckBox>("chkTempId").Checked = true;
@@ -143,6 +146,8 @@ namespace App.Tests
             Click(form, "btnGetUserName_Click");
             Assert.Equal("GetUserName OK", Message);
             Assert.Equal("Ann", Get<TextBox>("txtUserName").Text);
+            Click(form, "btnGetEnrollData_Click");
+            Assert.Equal("Ann", Row(6)["txtUserName"]);
             Number(8);
             Click(form, "btnGetUserName_Click");
             Assert.Equal("User Not Enrolled", Message);
