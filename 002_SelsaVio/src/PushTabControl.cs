@@ -58,18 +58,21 @@ namespace SelsaVio
                     int imgIndex = TabPages[i].ImageIndex;
                     string imgKey = TabPages[i].ImageKey;
                     // A 1x1 placeholder is drawn when the tab has no image; a key, when set, wins
-                    // over the index.
+                    // over the index. The image list hands out copies, so each is disposed.
                     Image img = new Bitmap(1, 1);
                     if (imgIndex > -1)
                     {
+                        img.Dispose();
                         img = ImageList.Images[imgIndex];
                     }
                     if (!string.IsNullOrEmpty(imgKey))
                     {
+                        img.Dispose();
                         img = ImageList.Images[imgKey];
                     }
                     // Icon is centred horizontally, 10 pixels below Padding.Y from the tab top.
                     e.Graphics.DrawImage(img, tabRect.X + (tabRect.Width - img.Width) / 2, tabRect.Top + this.Padding.Y + 10);
+                    img.Dispose();
 
                 }
 

@@ -42,6 +42,10 @@ namespace App.Tests
             OptAttLog.ClearAll();
             Assert.Empty(OptAttLog.Get());
             Assert.Equal(3, t.DCount("ZKAttlog", ""));
+
+            // the office database refuses the punch: the caller is told
+            Assert.True(t.Exec_S("create trigger NoPunch before insert on AttLog begin select raise(abort, 'refused'); end"));
+            Assert.Equal(0, OptAttLog.Add(Punch("9", new DateTime(2024, 3, 9, 9, 0, 0), "101")));
         }
 
         [Fact]
@@ -63,6 +67,12 @@ namespace App.Tests
             b.DevName = "Back gate";
             OptDevice.Update(b);
             Assert.Equal(3, OptDevice.Get().Count);
+            Assert.Equal("Back gate", OptDevice.Get("B2").DevName);
+            // a value the office database refuses (as SQL Server does one too long for its column)
+            Assert.True(t.Exec_S("create trigger Realtime1 before insert on Device when length(new.Realtime) > 1 begin select raise(abort, 'too long'); end"));
+            b.DevName = "Side gate";
+            b.Realtime = "10";
+            Assert.Equal(0, OptDevice.Update(b));
             Assert.Equal("Back gate", OptDevice.Get("B2").DevName);
 
             OptDevice.UpdateATTLOGStamp("11", "A1");
@@ -86,6 +96,16 @@ namespace App.Tests
             Assert.Single(OptDevice.Get());
             OptDevice.ClearAll();
             Assert.Empty(OptDevice.Get());
+        }
+
+        [Fact]
+        public void FindValueReadsTheWholeFieldOfItsKey()
+        {
+            Assert.Equal("2", Tools.FindValue("A=1\tB=2", "B"));
+            Assert.Equal("5", Tools.FindValue("XPIN=3\tPIN=5", "PIN"));
+            Assert.Equal("5", Tools.FindValue("PIN=5", "PIN"));
+            Assert.Equal("ab==", Tools.FindValue("TMP=ab==\tSIZE=4", "TMP"));
+            Assert.Equal("", Tools.FindValue("PIN\tSIZE=4", "PIN"));
         }
     }
 }

@@ -56,7 +56,7 @@ namespace App.Tests
                 Click(tab, "btnGetAllOplog_Click");
                 Assert.Equal(3, list.Items.Count);
                 ListViewItem first = list.Items[0];
-                Assert.Equal(new[] { "1", "1", "4", today.AddHours(10).ToString("dd/MM/yyyy HH:mm:ss"), "a", "b", "c", "d", "B2" },
+                Assert.Equal(new[] { "1", "1", "Enter Menu", today.AddHours(10).ToString("dd/MM/yyyy HH:mm:ss"), "a", "b", "c", "d", "B2" },
                     first.SubItems.Cast<ListViewItem.ListViewSubItem>().Select(s => s.Text));
 
                 Click(tab, "btnGetPeriodLog_Click");
@@ -102,6 +102,9 @@ namespace App.Tests
                 Click(tab, "btnSMSMngAdd_Click");
                 Assert.Equal("Please enter the SMS ID.", msg.Text);
 
+                id.Text = "5x";
+                Click(tab, "btnSMSMngAdd_Click");
+                Assert.Equal("The message could not be saved.", msg.Text);
                 id.Text = "5";
                 content.Text = "Hello";
                 Click(tab, "btnSMSMngAdd_Click");
@@ -128,6 +131,8 @@ namespace App.Tests
                 Assert.Equal(2, list.Items.Count);
 
                 device.Text = "A1";
+                Click(tab, "btnSMSMngUpload_Click");
+                Assert.Equal("There is no such message.", msg.Text);
                 list.Items[0].Selected = true;
                 Application.DoEvents();
                 Assert.Equal("5", id.Text);
@@ -154,6 +159,9 @@ namespace App.Tests
                 Assert.Null(OptSMS.Get(6));
                 Assert.Equal(new[] { "5" }, list.Items.Cast<ListViewItem>().Select(i => i.Text));
                 id.Text = "9";
+                Click(tab, "btnSMSMngRemove_Click");
+                Assert.Equal("There is no such message.", msg.Text);
+                id.Text = "x";
                 Click(tab, "btnSMSMngRemove_Click");
                 Assert.Equal("There is no such message.", msg.Text);
             }

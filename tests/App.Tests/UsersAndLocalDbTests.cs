@@ -91,12 +91,14 @@ namespace App.Tests
                 SqliteHelper.MigrateDBFromIntime(conn, "UserInfo", "ID, PIN, UserName");
             Assert.Equal("Ann", SqliteHelper.ExecuteScalar("select UserName from UserInfo where PIN = '7'"));
 
-            // pushdb.db -> office: the first column (ID) is left to the office table
+            // pushdb.db -> office: the first column (ID) is left to the office table; NULLs stay NULL
+            SqliteHelper.ExecuteNonQuery(SqliteHelper.ConnString, "insert into OpLog (OpType, DeviceID) values ('5', 'A1')");
             SqliteHelper.ExecuteNonQuery(SqliteHelper.ConnString, "insert into OpLog (Operator, OpTime, OpType, DeviceID) values ('0', @t, '4', 'A1')",
                 new SQLiteParameter("@t", new DateTime(2024, 3, 5, 8, 7, 9)));
             using (var conn = new SQLiteConnection(SqliteHelper.ConnString))
                 SqliteHelper.MigrateDBToIntime(conn, "OpLog", "ID, Operator, OpTime, OpType, DeviceID");
             Assert.Equal(new DateTime(2024, 3, 5, 8, 7, 9), t.DLookup("OpLog", "OpTime", "OpType = '4' and DeviceID = 'A1'"));
+            Assert.Equal(1, t.DCount("OpLog", "OpType = '5' and Operator is null and OpTime is null"));
 
             t.Exec_S("insert into SMS (SMSId) values (1); insert into DeviceCmds (DevSN) values ('A1'); insert into Workcode (ID, workcode) values (9, '9')");
             OptWorkcode.Add(new Workcode { WorkCode = "3", WorkName = "Home" });

@@ -157,12 +157,13 @@ namespace SelsaVio.DBProcess
             sql = sql.Replace("@Reserved1", CommonClass.T11.QuotedStr(attlog.Reserved1));
             sql = sql.Replace("@Reserved2", CommonClass.T11.QuotedStr(attlog.Reserved2));
             sql = sql.Replace("@DeviceID", CommonClass.T11.QuotedStr(attlog.DeviceID));
-            // A failed AttLog insert is only logged. The transfer log and ZKAttlog are still
-            // written afterwards.
+            // A failed AttLog insert is logged and makes the method return 0. The transfer log and
+            // ZKAttlog are still written afterwards.
+            int rt = 0;
             try
             {
                 CommonClass.ConsoleWrite(sql);
-                SqliteHelper.Exec_S_Access(sql.ToString());
+                rt = SqliteHelper.Exec_S_Access(sql.ToString());
             }
             catch (Exception ex)
             {
@@ -186,8 +187,8 @@ namespace SelsaVio.DBProcess
             {
 
                 // LogDate and logtime come from DateTime.Now, the moment of saving, not the punch
-                // time; AttTime holds the punch as text. The method's return value is only this
-                // insert's result, or 0 if it throws.
+                // time; AttTime holds the punch as text. The method returns this insert's result
+                // when the AttLog insert succeeded, and 0 otherwise or if it throws.
                 string strAccessSql = "Insert Into   [ZKAttlog]([AttTime] , [DeviceID] , [EnrollNumber] , [LogDate] , [logtime] , [Status] , [VerifyMode] , [WorkCode])" +
                     "Values (" +
                     CommonClass.T11.QuotedStr(CommonClass.DateTimeTostr(attlog.AttTime)) + " , "
@@ -199,7 +200,8 @@ namespace SelsaVio.DBProcess
                     + CommonClass.T11.QuotedStr(attlog.Verify) + " , "
                     + CommonClass.T11.QuotedStr(attlog.WorkCode) +
                     ")";
-                return SqliteHelper.Exec_S_Access(strAccessSql);
+                int zk = SqliteHelper.Exec_S_Access(strAccessSql);
+                return rt == 0 ? 0 : zk;
             }
             catch (Exception ex)
             {

@@ -86,10 +86,9 @@ namespace SelsaVio.DBProcess
         public static Device Get(string devSN)
         {
             Device device = new Device();
-            // LIKE makes % and _ in devSN act as wildcards, and SQLite's LIKE ignores ASCII case
-            // by default. If several rows match, each overwrites the same object, so the last row
-            // wins.
-            var dt = CommonClass.T11.OpenRecordSet("Select * From Device where DevSN like " + CommonClass.T11.QuotedStr(devSN));
+            // The serial is matched exactly. If several rows match, each overwrites the same
+            // object, so the last row wins.
+            var dt = CommonClass.T11.OpenRecordSet("Select * From Device where DevSN = " + CommonClass.T11.QuotedStr(devSN));
             if (dt != null)
             {
                 foreach (DataRow dr in dt.Rows)
@@ -200,10 +199,13 @@ namespace SelsaVio.DBProcess
         {
             // The whole row is replaced, so every field of device must already hold its intended
             // value, not just the changed ones. The delete and the insert are separate statements,
-            // so a failed insert leaves that ID without a row. With ID 0 the delete matches
+            // so when the insert fails the old row is written back. With ID 0 the delete matches
             // nothing and AddAccess assigns a new ID.
+            Device old = Get().Find(d => d.ID == device.ID);
             SqliteHelper.Exec_S_Access("delete from Device  where [ID]="+device.ID.ToString());
-            return AddAccess(device);
+            int rt = AddAccess(device);
+            if (rt == 0 && old != null) AddAccess(old);
+            return rt;
         }
 
         /// <summary>

@@ -99,8 +99,8 @@ namespace SelsaVio.DBProcess
 
         public static List<UserInfo> Get(List<string> pins)
         {
-            // The caller's list is changed in place: each entry becomes its quoted form. Passing
-            // the same list again would quote the values twice.
+            // A copy of the caller's list is quoted, so the caller's list stays as it was.
+            pins = new List<string>(pins);
             for (int i = 0; i < pins.Count; i++)
             {
                 pins[i] = CommonClass.T11.QuotedStr(pins[i]);

@@ -241,8 +241,9 @@ namespace SelsaVio.DBProcess
                                     Values += "?";
                                     OleDbParameter pDate = new OleDbParameter("@p" + rowParams.Count, OleDbType.Date);
                                     // The date is read as text and parsed, so it depends on the
-                                    // stored text being parseable in the current culture.
-                                    pDate.Value = Convert.ToDateTime(reader.GetString(reader.GetOrdinal(FieldName)));
+                                    // stored text being parseable in the current culture; NULL
+                                    // stays NULL.
+                                    pDate.Value = reader.IsDBNull(i) ? (object)DBNull.Value : Convert.ToDateTime(reader.GetString(reader.GetOrdinal(FieldName)));
                                     rowParams.Add(pDate);
                                 }
                             }
@@ -271,10 +272,8 @@ namespace SelsaVio.DBProcess
                                     }
                                     sql += "[" + FieldName + "]";
                                     Values += "?";
-                                    // Any other type is read with GetString, which throws on a
-                                    // NULL column and ends the whole migration outside the per-row
-                                    // try.
-                                    rowParams.Add(new OleDbParameter("@p" + rowParams.Count, reader.GetString(reader.GetOrdinal(FieldName))));
+                                    // Any other type is read with GetString; NULL stays NULL.
+                                    rowParams.Add(new OleDbParameter("@p" + rowParams.Count, reader.IsDBNull(i) ? (object)DBNull.Value : reader.GetString(reader.GetOrdinal(FieldName))));
                                 }
                             }
                         }
@@ -332,8 +331,8 @@ namespace SelsaVio.DBProcess
             }
 
             string cConnectionString = CommonClass.T11.GetConnectionString();
-            // Opened before the empty-input check, so an empty string still opens a connection and
-            // returns 0 without closing it.
+            // Opened before the empty-input check, so an empty string opens a connection, closes it
+            // and returns 0.
             OleDbConnection Conn = new OleDbConnection(cConnectionString);
             Conn.Open();
             if (Conn.State == System.Data.ConnectionState.Closed)
@@ -342,6 +341,7 @@ namespace SelsaVio.DBProcess
             }
             if (SQLstr.Trim() == "")
             {
+                Conn.Close();
                 return 0;
             }
             int Retval = 0;

@@ -13,23 +13,22 @@ namespace SelsaVio.DBProcess
         public static string FindValue(string content, string key)
         {
             string result = string.Empty;
-            int start = content.IndexOf(key);
+            // The key is found only as a whole field name: at the start or after a tab, followed by
+            // '='. The position in "\t" + content is the field's position in content.
+            int start = ("\t" + content).IndexOf("\t" + key + "=");
             if(start < 0)
                 return string.Empty;
 
             int endTabIndex = content.IndexOf("\t", start);
-            // If the key appears without a following tab and at index 0, neither branch runs and
-            // the result is empty.
             if (start >= 0 && endTabIndex > 0)
             {
-                // Split('=')[1] keeps only the text up to a second '=' and throws when the field
-                // has no '='.
-                result = content.Substring(start, content.IndexOf('\t', start) - start).Split('=')[1];
+                // The value is all that follows the key's '=', up to the tab, '=' signs included.
+                result = content.Substring(start, content.IndexOf('\t', start) - start).Substring(key.Length + 1);
             }
-            else if(start > 0 && endTabIndex <0)
+            else if(start >= 0 && endTabIndex <0)
             {
                 result = content.Substring(start);
-                // Skips the key plus one character, assumed to be '='.
+                // Skips the key and its '='.
                 result = result.Substring(key.Length+1);
             }
 

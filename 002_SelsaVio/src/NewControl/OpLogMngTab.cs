@@ -126,7 +126,7 @@ namespace SelsaVio.NewControl
             // SN. The index is 1-based and counts rows already in the view.
             lvOplog.Items.Add((lvOplog.Items.Count + 1).ToString());
             lvOplog.Items[lvOplog.Items.Count - 1].SubItems.Add(oplog.Operator);
-            lvOplog.Items[lvOplog.Items.Count - 1].SubItems.Add(oplog.OpType);
+            lvOplog.Items[lvOplog.Items.Count - 1].SubItems.Add(GetOpTypeStr(oplog.OpType));
             // The list shows day-first times, while the range boxes expect year-first text such as
             // "2015-02-03 00:00:00".
             lvOplog.Items[lvOplog.Items.Count - 1].SubItems.Add(oplog.OpTime.ToString("dd/MM/yyyy HH:mm:ss"));

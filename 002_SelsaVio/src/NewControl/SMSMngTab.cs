@@ -239,15 +239,16 @@ namespace SelsaVio.NewControl
         private string GetNowDateStr()
         {
             string nowDateStr = "";
-            int year = DateTime.Now.Year;
-            int month = DateTime.Now.Month;
-            int day = DateTime.Now.Day;
-            int hour = DateTime.Now.Hour;
-            int minute = DateTime.Now.Minute;
-            int second = DateTime.Now.Second;
+            DateTime now = DateTime.Now;
+            int year = now.Year;
+            int month = now.Month;
+            int day = now.Day;
+            int hour = now.Hour;
+            int minute = now.Minute;
+            int second = now.Second;
             // Fields are not zero-padded: 8 Feb 2015 09:05:03 gives "2015-2-8 9:5:3", unlike the
-            // "yyyy-MM-dd HH:mm:ss" format used in the list. Each DateTime.Now read is separate,
-            // so a second boundary can fall between fields.
+            // "yyyy-MM-dd HH:mm:ss" format used in the list. All fields come from one reading of
+            // the clock.
             nowDateStr = year.ToString() + "-" + month.ToString() + "-" + day.ToString() + " " + hour.ToString() + ":" + minute.ToString() + ":" + second.ToString();
             return nowDateStr;
         }
@@ -295,9 +296,16 @@ namespace SelsaVio.NewControl
             }
             SMS sm;
             // A database hit means this save is an update; otherwise a new SMS is built, and its
-            // ID (0 when not loaded) selects Add below. Convert.ToInt32 throws on non-numeric
-            // text, outside the try block.
-            sm = DBProcess.OptSMS.Get(Convert.ToInt32(txtSMSID.Text));
+            // ID (0 when not loaded) selects Add below. An ID, minutes or start time that does not
+            // parse is not saved.
+            int smsId, validMin;
+            DateTime beginTime;
+            if (!int.TryParse(txtSMSID.Text, out smsId) || !int.TryParse(txtValidMin.Text.Trim(), out validMin) || !DateTime.TryParse(txtStartTime.Text.Trim(), out beginTime))
+            {
+                SMSMessageShow(4);
+                return;
+            }
+            sm = DBProcess.OptSMS.Get(smsId);
             if (sm == null)
             {
                 sm = new SMS();
@@ -320,12 +328,12 @@ namespace SelsaVio.NewControl
             }
 
             sm.Type = type;
-            sm.SMSId = Convert.ToInt32(txtSMSID.Text);
-            // Convert.ToDateTime parses using the current culture; the New button fills this field
+            sm.SMSId = smsId;
+            // The start time is parsed using the current culture; the New button fills this field
             // with GetNowDateStr text such as "2015-2-8 9:5:3".
-            sm.BeginTime = Convert.ToDateTime(txtStartTime.Text.Trim());
+            sm.BeginTime = beginTime;
             sm.Content = txtSMSContent.Text.Trim();
-            sm.ValidTime = Convert.ToInt32(txtValidMin.Text.Trim());
+            sm.ValidTime = validMin;
             sm.UserID = txtUserID.Text.Trim();
             // Only personal messages keep a user ID and require one; for every other type it is
             // cleared before saving.
@@ -381,7 +389,12 @@ namespace SelsaVio.NewControl
             devCmd.CommitTime = DateTime.Now;
 
             // Reads the selected list row rather than the edit fields, so unsaved edits are not
-            // sent; with no row selected, SelectedItems[0] throws before the try block is reached.
+            // sent; with no row selected there is no message to send.
+            if (lstSMSInfo.SelectedItems.Count == 0)
+            {
+                SMSMessageShow(10);//信息不存在
+                return;
+            }
             String uid = lstSMSInfo.SelectedItems[0].SubItems[0].Text;//当前选中的项中的值。
             String type = lstSMSInfo.SelectedItems[0].SubItems[1].Text;
             String min = lstSMSInfo.SelectedItems[0].SubItems[2].Text;
@@ -418,6 +431,7 @@ namespace SelsaVio.NewControl
             }
             catch
             {
+                SMSMessageShow(9);
             }
         }
 
@@ -434,7 +448,8 @@ namespace SelsaVio.NewControl
             }
 
             SMS sm;
-            if (null == (sm = DBProcess.OptSMS.Get(Convert.ToInt32(txtSMSID.Text))))
+            int smsId;
+            if (!int.TryParse(txtSMSID.Text, out smsId) || null == (sm = DBProcess.OptSMS.Get(smsId)))
             {
                 SMSMessageShow(10);//信息不存在
                 return;
