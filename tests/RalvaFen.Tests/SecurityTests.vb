@@ -51,13 +51,16 @@ Public Class SecurityTests
     Public Sub NewSecurityForAUserReadsItsScreenRights()
         Dim t As T11_ = Nothing
         Dim ini As String = Seed("userdata", t)
-        AddWebUser(t, 5, "web", "5,1,1")
+        AddWebUser(t, 5, "web", "5,0,1")
         Assert.True(t.Exec_S("insert into secwebUsersList (User_id, Sec_ID, Sec_name, wFeatures) values (5, 1, 'Cust_List', " & t.QuotedStr(t.EncryptStr("1,0,1,0")) & ")"))
         Dim s As New Security_(5, "key", False, "", ini)
         Assert.Equal(5, s.UserData.User_id)
         Assert.Equal("web", s.UserData.User_name)
         Assert.True(s.UserData.Expires)
         Assert.Equal(20301231, s.UserData.Expire_date)
+        Assert.True(s.UserData.secUser.CanAddGroup)
+        Assert.False(s.UserData.secUser.CanDelGroup)
+        Assert.False(s.GetUserInfo(5).secUser.CanDelGroup)
         Assert.True(s.CanUserDoOperation("Cust_List", "Open"))
         Assert.False(s.CanUserDoOperation("Cust_List", "Add"))
         Assert.True(s.CanUserDoOperation("Cust_List", "edit"))
@@ -137,6 +140,9 @@ Public Class SecurityTests
         Dim childFeatures As String = ""
         s.GetUserMainPerm(2, childFeatures)
         Assert.Equal("1,0,1,0,1,1", childFeatures)
+        Assert.True(s.OverrideChildrenPremissions(1, ""))
+        s.GetUserMainPerm(2, childFeatures)
+        Assert.Equal("1,1,1,1,1,1", childFeatures)
 
         Assert.True(t.Exec_S("insert into Firms values (1, 0, 'Head'); insert into Firms values (2, 1, 'North');" &
                              "insert into Firms values (3, 2, 'Depot'); insert into Firms values (4, 1, 'South')"))

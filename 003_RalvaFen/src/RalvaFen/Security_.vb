@@ -139,7 +139,7 @@ Namespace RalvaFen
             O.User_id = dR.Item("User_id")
             O.User_name = T11.DecryptStr(dR.Item("User_name"))
 
-            GetUserPremRecValues(T11.Asstring(dR.Item("wFeatures")), O)
+            GetUserPremRecValues(T11.DecryptStr(T11.Asstring(dR.Item("wFeatures"))), O)
 
 
             GetUserInfo = O
@@ -166,7 +166,7 @@ Namespace RalvaFen
                 R.Expire_date = T11.AsIntegerF(dR.Item("Expire_date"))
                 R.Expires = T11.AsBooleanF(dR.Item("Expires"))
 
-                GetUserPremRecValues(T11.Asstring(dR.Item("WFeatures")), R)
+                GetUserPremRecValues(R.Features, R)
                 dT.Dispose()
 
 
@@ -240,7 +240,7 @@ Namespace RalvaFen
             Dim con As SqlClient.SqlConnection = Nothing
             OverrideChildrenPremissions = False
             Try
-                If pFeatures = 0 Then Call GetUserMainPerm(pParent_Id, pFeatures)
+                If pFeatures = "" OrElse pFeatures = 0 Then Call GetUserMainPerm(pParent_Id, pFeatures)
                 T11.Excute_SQL(con, "update [secUsers] set [wFeatures]='" & Replace(T11.EncryptStr(pFeatures), "'", "''") & "' where parent_Id=" & T11.IntToStr(pParent_Id) & "  ")
 
 
@@ -421,7 +421,7 @@ Namespace RalvaFen
                 SaveSetting(132, "Warningdays", SetupData.Warningdays)
 
             Catch ex As Exception
-
+                T11.AddToLog(ex.Message, 0)
             End Try
 
 
