@@ -1,8 +1,8 @@
 // Stand-in for the fingerprint terminal and its vendor SDK (a device, which can't be had here): a
 // plain terminal kept in memory with one set of enrolment records, user names and privileges, and
-// only what frmEnroll and Program call. Records travel through the callers' pinned buffers in one
-// fixed layout of ENROLL_DATA_SIZE bytes. A number never set reads back as an all-clear record; a
-// failed call returns false and leaves an error code (GetLastError).
+// whether the PC holds it, with only what frmEnroll and Program call. Records travel through the
+// callers' pinned buffers in one fixed layout of ENROLL_DATA_SIZE bytes. A number never set reads
+// back as an all-clear record; a failed call returns false and leaves an error code (GetLastError).
 using System;
 using System.Collections.Generic;
 using System.IO;
