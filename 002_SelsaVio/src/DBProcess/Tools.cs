@@ -23,7 +23,7 @@ namespace SelsaVio.DBProcess
             if (start >= 0 && endTabIndex > 0)
             {
                 // The value is all that follows the key's '=', up to the tab, '=' signs included.
-                result = content.Substring(start, content.IndexOf('\t', start) - start).Substring(key.Length + 1);
+                result = content.Substring(start, endTabIndex - start).Substring(key.Length + 1);
             }
             else if(start >= 0 && endTabIndex <0)
             {
