@@ -124,7 +124,7 @@ namespace SelsaVio.DBProcess
         {
             // Only AttLog is emptied; ZKAttlog rows and the transfer log stay as they are.
             string strSql = "delete from AttLog";
-            return SqliteHelper.Exec_S_Access(strSql.ToString());
+            return SqliteHelper.Exec_S_Access(strSql);
         }
 
 
@@ -137,7 +137,7 @@ namespace SelsaVio.DBProcess
         public static int Add(AttLog attlog)
         { 
             // The caller's ID is always replaced by the next free ID before the insert.
-            attlog.ID = CommonClass.T11.AsIntegerF(CommonClass.T11.Get_Next_ID_S("AttLog", "ID",""));
+            attlog.ID = CommonClass.T11.Get_Next_ID_S("AttLog", "ID","");
             StringBuilder sbSql = new StringBuilder();
             sbSql.Append("insert into AttLog(");
             sbSql.Append("[PIN] , [AttTime] , [Status] , [Verify] , [WorkCode] , [Reserved1] , [Reserved2] , [DeviceID] , [ID]");
@@ -163,12 +163,12 @@ namespace SelsaVio.DBProcess
             try
             {
                 CommonClass.ConsoleWrite(sql);
-                rt = SqliteHelper.Exec_S_Access(sql.ToString());
+                rt = SqliteHelper.Exec_S_Access(sql);
             }
             catch (Exception ex)
             {
                 CommonClass.ConsoleWrite(sql);
-                CommonClass.ConsoleWrite("error:" + ex.Message.ToString());
+                CommonClass.ConsoleWrite("error:" + ex.Message);
             }
             TPush_record tRecord = new TPush_record();
             tRecord.DeviceID = attlog.DeviceID;
@@ -205,7 +205,7 @@ namespace SelsaVio.DBProcess
             }
             catch (Exception ex)
             {
-                CommonClass.ConsoleWrite("error:" + ex.Message.ToString());
+                CommonClass.ConsoleWrite("error:" + ex.Message);
                 return 0;
             }
 

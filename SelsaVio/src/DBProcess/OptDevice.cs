@@ -146,7 +146,7 @@ namespace SelsaVio.DBProcess
                 // A non-zero ID is kept as given. Update relies on this to put the row back under
                 // the same ID.
                 if (device.ID == 0)
-                    device.ID = CommonClass.T11.AsIntegerF(CommonClass.T11.Get_Next_ID_S("Device", "Id",""));
+                    device.ID = CommonClass.T11.Get_Next_ID_S("Device", "Id","");
                 // No placeholder is a prefix of another: "@Delay" does not match inside
                 // "@ErrorDelay", because there the @ is followed by Error. A new name such as
                 // "@Time" would break "@TimeZone" and "@Timeout".
@@ -179,12 +179,12 @@ namespace SelsaVio.DBProcess
                 // A thrown error is logged and the method returns 0. Both log lines carry the
                 // "error:" prefix even when the insert succeeds.
                 rt = SqliteHelper.Exec_S_Access(strSql);
-                CommonClass.ConsoleWrite("error:" + strSql.ToString());
+                CommonClass.ConsoleWrite("error:" + strSql);
             }
             catch (Exception ex)
             {
-                CommonClass.ConsoleWrite("error:" + strSql.ToString());
-                CommonClass.ConsoleWrite("error:" + ex.Message.ToString());
+                CommonClass.ConsoleWrite("error:" + strSql);
+                CommonClass.ConsoleWrite("error:" + ex.Message);
             }
             return rt;
         }
@@ -312,7 +312,7 @@ namespace SelsaVio.DBProcess
             // Errors are swallowed here, as in SetZeroATTLOGStamp.
             try
             {
-                SqliteHelper.Exec_S_Access(sqlAll.ToString());
+                SqliteHelper.Exec_S_Access(sqlAll);
             }
             catch
             {
@@ -366,7 +366,7 @@ namespace SelsaVio.DBProcess
         public static int ClearAll()
         {
             string strSql = "delete from Device";
-            return SqliteHelper.Exec_S_Access(strSql.ToString());
+            return SqliteHelper.Exec_S_Access(strSql);
         }
     }
 }

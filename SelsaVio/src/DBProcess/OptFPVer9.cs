@@ -140,14 +140,12 @@ namespace SelsaVio.DBProcess
                 sql = sql.Replace("@TmpStr", CommonClass.T11.QuotedStr(fp.TmpStr));
                 sql = sql.Replace("@Version", CommonClass.T11.QuotedStr(fp.Version));
                 sql = sql.Replace("@Reserved", CommonClass.T11.IntAsStrF(fp.Reserved));
-                int i = 0;
-                i = SqliteHelper.Exec_S_Access(sql);
-                return i;
+                return SqliteHelper.Exec_S_Access(sql);
             }
             catch (Exception ex)
             {
                 // A failure is only logged, and 0 is returned like an insert that changed nothing.
-                CommonClass.ConsoleWrite("error:" + ex.Message.ToString());
+                CommonClass.ConsoleWrite("error:" + ex.Message);
             }
             return 0;
         }
@@ -166,7 +164,7 @@ namespace SelsaVio.DBProcess
         {
             // Removes all fingerprint templates, with no filter.
             string strSql = "delete from FPVer9";
-            return SqliteHelper.Exec_S_Access(strSql.ToString());
+            return SqliteHelper.Exec_S_Access(strSql);
         }
     }
 }

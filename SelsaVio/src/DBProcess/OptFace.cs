@@ -148,16 +148,13 @@ namespace SelsaVio.DBProcess
                 sql = sql.Replace("@TmpStr", CommonClass.T11.QuotedStr(face.TmpStr));
                 sql = sql.Replace("@Version", CommonClass.T11.QuotedStr(face.Version));
                 sql = sql.Replace("@Reserved", CommonClass.T11.IntAsStrF(face.Reserved));
-                int i = 0;
-                
-                i = SqliteHelper.Exec_S_Access(sql);
-                return i;
+                return SqliteHelper.Exec_S_Access(sql);
             }
             catch (Exception ex)
             {
                 // A failure is only logged and the method returns 0, so callers see the same value
                 // as an insert that changed nothing.
-                CommonClass.ConsoleWrite("error:" + ex.Message.ToString());
+                CommonClass.ConsoleWrite("error:" + ex.Message);
             }
             return 0;
         }
@@ -176,7 +173,7 @@ namespace SelsaVio.DBProcess
         {
             string strSql = "delete from Face";
             // Removes all face templates, with no filter.
-            return SqliteHelper.Exec_S_Access(strSql.ToString());
+            return SqliteHelper.Exec_S_Access(strSql);
         }
     }
 }

@@ -25,7 +25,7 @@ namespace SelsaVio.DBProcess
                 // An ID of 0 is replaced with the value from Get_Next_ID_S before the insert. It
                 // is written back into the passed object, so the caller sees the ID that was
                 // stored.
-                if (user.ID == 0) user.ID = CommonClass.T11.AsIntegerF(CommonClass.T11.Get_Next_ID_S("UserInfo", "Id", ""));
+                if (user.ID == 0) user.ID = CommonClass.T11.Get_Next_ID_S("UserInfo", "Id", "");
 
                 sql = "insert into UserInfo([Id],DevSN,PIN,UserName,Passwd,IDCard,Grp,TZ,Pri) values (@id,@DevSN,@PIN,@UserName,@Passwd,@IDCard,@Grp,@TZ,@Pri) ";
 
@@ -42,14 +42,13 @@ namespace SelsaVio.DBProcess
                 sql = sql.Replace("@Grp", CommonClass.T11.QuotedStr(user.Grp));
                 sql = sql.Replace("@TZ", CommonClass.T11.QuotedStr(user.TZ));
 
-                int i = SqliteHelper.Exec_S_Access(sql);
-                return i;
+                return SqliteHelper.Exec_S_Access(sql);
             }
             catch (Exception ex)
             {
                 // The full statement is logged before the message, and then 0 is returned.
                 CommonClass.ConsoleWrite(sql);
-                CommonClass.ConsoleWrite("error:"+ex.Message.ToString() );
+                CommonClass.ConsoleWrite("error:"+ex.Message);
             }
             return 0;
         }
@@ -59,7 +58,7 @@ namespace SelsaVio.DBProcess
             // Update runs a delete by ID and then a fresh insert, not an SQL update. The delete
             // count is not checked. If user.ID is 0, the delete targets ID 0 and the insert takes
             // a new ID in AddAccess.
-            int i= SqliteHelper.Exec_S_Access("delete from UserInfo where [ID]= "+ CommonClass.T11.AsstringF(user.ID));
+            SqliteHelper.Exec_S_Access("delete from UserInfo where [ID]= "+ CommonClass.T11.AsstringF(user.ID));
             return AddAccess(user);
 
         }
@@ -191,7 +190,7 @@ namespace SelsaVio.DBProcess
             string strSql = "delete from UserInfo";
             // Removes every user row. Face and fingerprint rows live in their own tables and are
             // left as they are.
-            return SqliteHelper.Exec_S_Access(strSql.ToString());
+            return SqliteHelper.Exec_S_Access(strSql);
         }
     }
 }

@@ -45,12 +45,11 @@ namespace SelsaVio.DBProcess
                 sql = sql.Replace("@workcode", CommonClass.T11.QuotedStr(workcode.WorkCode));
                 sql = sql.Replace("@workname", CommonClass.T11.QuotedStr(workcode.WorkName));
 
-                int i = 0;
-                i = SqliteHelper.Exec_S_Access(sql);
+                SqliteHelper.Exec_S_Access(sql);
             }
             catch (Exception ex)
             {
-                CommonClass.ConsoleWrite("error:" + ex.Message.ToString());
+                CommonClass.ConsoleWrite("error:" + ex.Message);
             }
         }
 

@@ -54,14 +54,14 @@ namespace SelsaVio.DBProcess
                     pAdapter.InsertCommand = cmdBld.GetInsertCommand();
                     // Update inserts every filled row; a unique index clash (for example the same
                     // PIN and AttTime in AttLog) throws and ends the copy at that row.
-                    int a = pAdapter.Update(pData);
+                    pAdapter.Update(pData);
                 }
             }
             catch (Exception ex)
             {
                 // Any failure is only logged, so the caller cannot tell a partial copy from a full
                 // one.
-                CommonClass.ConsoleWrite("error:" + ex.Message.ToString(), new object[] { });
+                CommonClass.ConsoleWrite("error:" + ex.Message);
             }
         }
         /// <summary>
@@ -103,8 +103,7 @@ namespace SelsaVio.DBProcess
             try
             {
                 List<Device> lstDevice = OptDevice.Get();
-                int i = 0;           
-                for (i = 0; i < lstDevice.Count ; i++)
+                for (int i = 0; i < lstDevice.Count ; i++)
                 {
                     OptDevice.AddAccess(lstDevice[i]);
                 }
@@ -209,21 +208,19 @@ namespace SelsaVio.DBProcess
             {
                 while (reader.Read())
                 {
-                    // Computed but not read afterwards; column names come from the reader.
-                    string arrFieldNames = FieldsNames.Replace('[', ' ').Replace(']', ' ');
                     string FieldName = "";
                     string sql = "";
                     string Values = "";
                     List<OleDbParameter> rowParams = new List<OleDbParameter>();
                     for (int i = 0; i < reader.FieldCount; i++)
                     {
-                        FieldName = reader.GetName(i).ToString().Trim();
+                        FieldName = reader.GetName(i).Trim();
                         if (FieldName.Trim() != "")
                         {
                             // Type names are compared in upper case against CLR type names; only
                             // System.DateTime and System.DateTimeOffset can match a real CLR type
                             // name, the others never match.
-                            if (reader.GetFieldType(i).ToString().ToUpper() == "System.Date".ToString().ToUpper() || reader.GetFieldType(i).ToString().ToUpper() == "System.DateTime2".ToString().ToUpper() || reader.GetFieldType(i).ToString().ToUpper() == "System.DateTime".ToString().ToUpper() || reader.GetFieldType(i).ToString().ToUpper() == "System.Time".ToString().ToUpper() || reader.GetFieldType(i).ToString().ToUpper() == "System.DateTimeOffset".ToString().ToUpper())
+                            if (reader.GetFieldType(i).ToString().ToUpper() == "System.Date".ToUpper() || reader.GetFieldType(i).ToString().ToUpper() == "System.DateTime2".ToUpper() || reader.GetFieldType(i).ToString().ToUpper() == "System.DateTime".ToUpper() || reader.GetFieldType(i).ToString().ToUpper() == "System.Time".ToUpper() || reader.GetFieldType(i).ToString().ToUpper() == "System.DateTimeOffset".ToUpper())
                             {
                                 // Ordinal 0 is always skipped, so the first selected column
                                 // (normally ID) is never copied and the target supplies its own
@@ -247,7 +244,7 @@ namespace SelsaVio.DBProcess
                                     rowParams.Add(pDate);
                                 }
                             }
-                            else if (reader.GetFieldType(i).ToString().ToUpper() == "System.Int".ToString().ToUpper() || reader.GetFieldType(i).ToString().ToUpper() == "System.Int64".ToString().ToUpper() || reader.GetFieldType(i).ToString().ToUpper() == "System.Int32".ToString().ToUpper() || reader.GetFieldType(i).ToString().ToUpper() == "System.Int16".ToString().ToUpper() || reader.GetFieldType(i).ToString().ToUpper() == "System.Float".ToString().ToUpper() || reader.GetFieldType(i).ToString().ToUpper() == "System.Decimal".ToString().ToUpper() || reader.GetFieldType(i).ToString().ToUpper() == "System.BigInt".ToString().ToUpper() || reader.GetFieldType(i).ToString().ToUpper() == "System.Money".ToString().ToUpper() || reader.GetFieldType(i).ToString().ToUpper() == "System.Real".ToString().ToUpper() || reader.GetFieldType(i).ToString().ToUpper() == "System.TinyInt".ToString().ToUpper())
+                            else if (reader.GetFieldType(i).ToString().ToUpper() == "System.Int".ToUpper() || reader.GetFieldType(i).ToString().ToUpper() == "System.Int64".ToUpper() || reader.GetFieldType(i).ToString().ToUpper() == "System.Int32".ToUpper() || reader.GetFieldType(i).ToString().ToUpper() == "System.Int16".ToUpper() || reader.GetFieldType(i).ToString().ToUpper() == "System.Float".ToUpper() || reader.GetFieldType(i).ToString().ToUpper() == "System.Decimal".ToUpper() || reader.GetFieldType(i).ToString().ToUpper() == "System.BigInt".ToUpper() || reader.GetFieldType(i).ToString().ToUpper() == "System.Money".ToUpper() || reader.GetFieldType(i).ToString().ToUpper() == "System.Real".ToUpper() || reader.GetFieldType(i).ToString().ToUpper() == "System.TinyInt".ToUpper())
                             {
                                 if (reader.GetOrdinal(FieldName) > 0)
                                 {
@@ -297,22 +294,17 @@ namespace SelsaVio.DBProcess
                     {
                         // A failed row is logged and the loop moves on, so the copy continues past
                         // it.
-                        CommonClass.ConsoleWrite("error:" + ex.Message.ToString(), new object[] { });
+                        CommonClass.ConsoleWrite("error:" + ex.Message);
                     }
                 }
             }
-            CommonClass.ConsoleWrite(sbInsert, new object[] { });
+            CommonClass.ConsoleWrite(sbInsert);
 
         }
 
         public static int Exec_S(string SQLstr)
         {
-            StringBuilder strSql;
-            int Exec_S_iRet;
-            strSql = new StringBuilder();
-            strSql.Append(SQLstr);
-            Exec_S_iRet = ExecuteNonQuery(SqliteHelper.ConnString, strSql.ToString());
-            return Exec_S_iRet;
+            return ExecuteNonQuery(SqliteHelper.ConnString, SQLstr);
         }
         /// <summary>
         /// 在Access中执行SQL语句
@@ -365,8 +357,7 @@ namespace SelsaVio.DBProcess
         /// <returns></returns>
         public static SQLiteConnection openDataBase()
         {
-            string ConnString = SqliteHelper.connString;
-            SQLiteConnection connection = new SQLiteConnection(ConnString);
+            SQLiteConnection connection = new SQLiteConnection(SqliteHelper.connString);
             connection.Open();
             SQLiteCommand cmd = new SQLiteCommand(@"CREATE TABLE IF NOT EXISTS [AttLog] (
   [ID]  integer PRIMARY KEY AUTOINCREMENT,
@@ -542,7 +533,6 @@ namespace SelsaVio.DBProcess
 
         public static void TansferDataBase()
         {
-            string ConnString = connString;
             // Empties these four office tables before the copy, but only Workcode is copied back
             // afterwards.
             Exec_S_Access("Delete from [DeviceCmds];Delete from [OpLog] ;Delete from [SMS];Delete from [Workcode] ;");
@@ -780,17 +770,12 @@ namespace SelsaVio.DBProcess
                     {
                         try
                         {
-                            string sSql = string.Empty;
-                            SQLiteParameter[] parameters = null;
-                            int val;
                             foreach (ManySql manysql in SQLStringList)
                             {
-                                sSql = manysql.sSql;
-                                parameters = manysql.Paras;
                                 // The same command object is refilled for each statement; clearing
                                 // parameters below keeps earlier ones from being added again.
-                                PrepareCommand(cmd, conn, tx, sSql, parameters);
-                                val = cmd.ExecuteNonQuery();
+                                PrepareCommand(cmd, conn, tx, manysql.sSql, manysql.Paras);
+                                cmd.ExecuteNonQuery();
                                 cmd.Parameters.Clear();
                             }
                             tx.Commit();
