@@ -218,8 +218,8 @@ namespace SelsaVio.DBProcess
             StringBuilder sbSql = new StringBuilder();
             sbSql.Append("update Device set ");
             sbSql.Append(" ATTLOGStamp =  " + CommonClass.T11.QuotedStr(stamp));
-            // The serial is matched exactly with "=", unlike the LIKE lookup in Get(devSN). An
-            // unknown serial changes no row and raises no error.
+            // The serial is matched exactly with "=", as in Get(devSN). An unknown serial changes no
+            // row and raises no error.
             sbSql.Append(" where DevSN= " + CommonClass.T11.QuotedStr(devSN));
             SqliteHelper.Exec_S_Access(sbSql.ToString());
         }
@@ -348,15 +348,13 @@ namespace SelsaVio.DBProcess
         /// <summary>
         /// 从本地数据库中删除那些连接到服务器的设备
         /// </summary>
-        /// <param name="pins"></param>
+        /// <param name="snList"></param>
         /// <returns></returns>
-        public static int Delete(List<string> pins)
+        public static int Delete(List<string> snList)
         {
             StringBuilder sbSql = new StringBuilder();
             sbSql.Append("delete from Device ");
-            // The list holds device serials despite its name, and it is matched against DevSN
-            // only.
-            sbSql.Append(string.Format("  where DevSN in ({0}) ", Tools.UnionString(pins)));
+            sbSql.Append(string.Format("  where DevSN in ({0}) ", Tools.UnionString(snList)));
             return SqliteHelper.Exec_S_Access(sbSql.ToString());
         }
         /// <summary>

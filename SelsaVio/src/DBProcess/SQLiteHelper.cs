@@ -17,10 +17,10 @@ namespace SelsaVio.DBProcess
     {
         public static char[] delimcomma = new char[] { ',' };
         public static char[] delimsemi = new char[] { ';' };
-        public static char[] delim14 = new char[] { '|' };
-        public static char[] delimrbr = new char[] { '[' };
-        public static char[] delimlBr = new char[] { ']' };
-        public static char[] delimlneline = new char[] { '\n' };
+        public static char[] delimpipe = new char[] { '|' };
+        public static char[] delimlbr = new char[] { '[' };
+        public static char[] delimrbr = new char[] { ']' };
+        public static char[] delimnewline = new char[] { '\n' };
         /// <summary>
         /// Built from the working directory at type load, so the database file is resolved relative
         /// to whatever directory the process starts in, not the executable's folder.
