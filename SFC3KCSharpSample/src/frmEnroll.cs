@@ -377,7 +377,7 @@ namespace SFC3KCSharpSample
 
         }
 
-        private void btnalllData_Click(object sender, EventArgs e)
+        private void btnClearAllData_Click(object sender, EventArgs e)
         {
             if (CommonClass.SureDialog("Are you Sure Empty All Log Data", "Are you Sure Empty All Log Data"))
             {
@@ -591,10 +591,6 @@ namespace SFC3KCSharpSample
             }
         }
 
-        private void button1_Click(object sender, EventArgs e)
-        {
-
-        }
         private void DisplayDataUser2()
         {
         }
@@ -610,11 +606,11 @@ namespace SFC3KCSharpSample
             DataTable dt = new DataTable();
             adapt = new System.Data.OleDb.OleDbDataAdapter("select EnrollNumber, EnrollNum , chkTempId , txtTempId , chkManager , chkCard , txtCard0,txtCard1 , txtUserName , chkFinger1, lstFinger1, chkFinger2 , lstFinger2  from KJ_tblEnroll", con);
             adapt.Fill(dt);
-            dataGridView2.DataSource = dt;
+            dgvEnrollUsers.DataSource = dt;
             con.Close();
         }
 
-        private void button2_Click(object sender, EventArgs e)
+        private void btnRefresh_Click(object sender, EventArgs e)
         {
             DisplayDataUser();
         }
@@ -642,14 +638,14 @@ namespace SFC3KCSharpSample
         {
             GetUserListFromDB("where EnrollNumber=" + EnrollNumber1.ToString(), ref enUser);
         }
-        private void dataGridView2_CellMouseClick(object sender, DataGridViewCellMouseEventArgs e)
+        private void dgvEnrollUsers_CellMouseClick(object sender, DataGridViewCellMouseEventArgs e)
         {
             // A RowIndex of -1 is the column header. Clicking it clears the selection and the form
             // instead of loading a record.
             if (e.RowIndex > -1)
             {
                 ResetEnrollUsers(ref selectedEnrollUser);
-                selectedEnrollUser.EnrollNumber = CommonClass.T11.AsIntegerF(dataGridView2.Rows[e.RowIndex].Cells[0].Value);
+                selectedEnrollUser.EnrollNumber = CommonClass.T11.AsIntegerF(dgvEnrollUsers.Rows[e.RowIndex].Cells[0].Value);
                 FillUserEnrollRecord(selectedEnrollUser.EnrollNumber, ref selectedEnrollUser);
                 txtEnrollNum.Text = selectedEnrollUser.EnrollNumber.ToString();
                 // Builds the text fields and fingerprint strings from the controls just filled.
@@ -899,14 +895,14 @@ namespace SFC3KCSharpSample
             else InserttblEnrollRow(enUser);
         }
 
-        private void button4_Click(object sender, EventArgs e)
+        private void btnMoveToMyDB_Click(object sender, EventArgs e)
         {
             EnrollUsers enUser = new EnrollUsers();
             MoveFinguresDataFromEnrollDB("", ref enUser);
             MessageBox.Show("Record Updated Successfully");
         }
 
-        private void button3_Click(object sender, EventArgs e)
+        private void btnDeleteRecord_Click(object sender, EventArgs e)
         {
             // A zero number means nothing is selected, because ResetEnrollUsers callers and header
             // clicks set it to 0.
@@ -922,7 +918,7 @@ namespace SFC3KCSharpSample
             }
         }
 
-        private void button1_Click_1(object sender, EventArgs e)
+        private void btnClearText_Click(object sender, EventArgs e)
         {
             txtEnrollNum.Text = "0";
             chkTempId.Checked = false;
@@ -944,7 +940,7 @@ namespace SFC3KCSharpSample
         /// Renumbers a user. The old number is deleted on the terminal, the local row is renamed,
         /// and the current record is written back under the new number.
         /// </summary>
-        private void button5_Click(object sender, EventArgs e)
+        private void btnChangeUserNo_Click(object sender, EventArgs e)
         {
             int Oldid = CommonClass.T11.AsIntegerF(txtEnrollNum.Text);
             if (Oldid == 0) return;
@@ -1026,21 +1022,21 @@ namespace SFC3KCSharpSample
             this.btnSetAllEnrollData = new System.Windows.Forms.Button();
             this.btnGetAllEnrollData = new System.Windows.Forms.Button();
             this.btnSetUsername = new System.Windows.Forms.Button();
-            this.btnalllData = new System.Windows.Forms.Button();
+            this.btnClearAllData = new System.Windows.Forms.Button();
             this.btnEmptyEnroll = new System.Windows.Forms.Button();
             this.btnModifyPrifilege = new System.Windows.Forms.Button();
             this.btnGetEnrollInfo = new System.Windows.Forms.Button();
             this.btnExit = new System.Windows.Forms.Button();
             this.btnDeleteDB = new System.Windows.Forms.Button();
             this.panel1 = new System.Windows.Forms.Panel();
-            this.button4 = new System.Windows.Forms.Button();
-            this.button2 = new System.Windows.Forms.Button();
-            this.button3 = new System.Windows.Forms.Button();
-            this.dataGridView2 = new System.Windows.Forms.DataGridView();
-            this.button1 = new System.Windows.Forms.Button();
-            this.button5 = new System.Windows.Forms.Button();
+            this.btnMoveToMyDB = new System.Windows.Forms.Button();
+            this.btnRefresh = new System.Windows.Forms.Button();
+            this.btnDeleteRecord = new System.Windows.Forms.Button();
+            this.dgvEnrollUsers = new System.Windows.Forms.DataGridView();
+            this.btnClearText = new System.Windows.Forms.Button();
+            this.btnChangeUserNo = new System.Windows.Forms.Button();
             this.panel1.SuspendLayout();
-            ((System.ComponentModel.ISupportInitialize)(this.dataGridView2)).BeginInit();
+            ((System.ComponentModel.ISupportInitialize)(this.dgvEnrollUsers)).BeginInit();
             this.SuspendLayout();
             // 
             // lblMessage
@@ -1318,16 +1314,16 @@ namespace SFC3KCSharpSample
             this.btnSetUsername.UseVisualStyleBackColor = true;
             this.btnSetUsername.Click += new System.EventHandler(this.btnSetUsername_Click);
             // 
-            // btnalllData
+            // btnClearAllData
             // 
-            this.btnalllData.Font = new System.Drawing.Font("Times New Roman", 12F, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, ((byte)(0)));
-            this.btnalllData.Location = new System.Drawing.Point(675, 477);
-            this.btnalllData.Name = "btnalllData";
-            this.btnalllData.Size = new System.Drawing.Size(175, 35);
-            this.btnalllData.TabIndex = 36;
-            this.btnalllData.Text = "Clear All Data(E, GL, SL)";
-            this.btnalllData.UseVisualStyleBackColor = true;
-            this.btnalllData.Click += new System.EventHandler(this.btnalllData_Click);
+            this.btnClearAllData.Font = new System.Drawing.Font("Times New Roman", 12F, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, ((byte)(0)));
+            this.btnClearAllData.Location = new System.Drawing.Point(675, 477);
+            this.btnClearAllData.Name = "btnClearAllData";
+            this.btnClearAllData.Size = new System.Drawing.Size(175, 35);
+            this.btnClearAllData.TabIndex = 36;
+            this.btnClearAllData.Text = "Clear All Data(E, GL, SL)";
+            this.btnClearAllData.UseVisualStyleBackColor = true;
+            this.btnClearAllData.Click += new System.EventHandler(this.btnClearAllData_Click);
             // 
             // btnEmptyEnroll
             // 
@@ -1387,89 +1383,89 @@ namespace SFC3KCSharpSample
             // 
             // panel1
             // 
-            this.panel1.Controls.Add(this.button4);
-            this.panel1.Controls.Add(this.button2);
-            this.panel1.Controls.Add(this.button3);
+            this.panel1.Controls.Add(this.btnMoveToMyDB);
+            this.panel1.Controls.Add(this.btnRefresh);
+            this.panel1.Controls.Add(this.btnDeleteRecord);
             this.panel1.Controls.Add(this.btnExit);
             this.panel1.Location = new System.Drawing.Point(12, 12);
             this.panel1.Name = "panel1";
             this.panel1.Size = new System.Drawing.Size(376, 38);
             this.panel1.TabIndex = 40;
             // 
-            // button4
+            // btnMoveToMyDB
             // 
-            this.button4.Location = new System.Drawing.Point(3, 8);
-            this.button4.Name = "button4";
-            this.button4.Size = new System.Drawing.Size(75, 23);
-            this.button4.TabIndex = 18;
-            this.button4.Text = "Move To MyDB";
-            this.button4.UseVisualStyleBackColor = true;
-            this.button4.Visible = false;
-            this.button4.Click += new System.EventHandler(this.button4_Click);
+            this.btnMoveToMyDB.Location = new System.Drawing.Point(3, 8);
+            this.btnMoveToMyDB.Name = "btnMoveToMyDB";
+            this.btnMoveToMyDB.Size = new System.Drawing.Size(75, 23);
+            this.btnMoveToMyDB.TabIndex = 18;
+            this.btnMoveToMyDB.Text = "Move To MyDB";
+            this.btnMoveToMyDB.UseVisualStyleBackColor = true;
+            this.btnMoveToMyDB.Visible = false;
+            this.btnMoveToMyDB.Click += new System.EventHandler(this.btnMoveToMyDB_Click);
             // 
-            // button2
+            // btnRefresh
             // 
-            this.button2.Location = new System.Drawing.Point(298, 8);
-            this.button2.Name = "button2";
-            this.button2.Size = new System.Drawing.Size(75, 23);
-            this.button2.TabIndex = 17;
-            this.button2.Text = "Refresh";
-            this.button2.UseVisualStyleBackColor = true;
-            this.button2.Click += new System.EventHandler(this.button2_Click);
+            this.btnRefresh.Location = new System.Drawing.Point(298, 8);
+            this.btnRefresh.Name = "btnRefresh";
+            this.btnRefresh.Size = new System.Drawing.Size(75, 23);
+            this.btnRefresh.TabIndex = 17;
+            this.btnRefresh.Text = "Refresh";
+            this.btnRefresh.UseVisualStyleBackColor = true;
+            this.btnRefresh.Click += new System.EventHandler(this.btnRefresh_Click);
             // 
-            // button3
+            // btnDeleteRecord
             // 
-            this.button3.Location = new System.Drawing.Point(217, 8);
-            this.button3.Name = "button3";
-            this.button3.Size = new System.Drawing.Size(75, 23);
-            this.button3.TabIndex = 16;
-            this.button3.Text = "Delete";
-            this.button3.UseVisualStyleBackColor = true;
-            this.button3.Click += new System.EventHandler(this.button3_Click);
+            this.btnDeleteRecord.Location = new System.Drawing.Point(217, 8);
+            this.btnDeleteRecord.Name = "btnDeleteRecord";
+            this.btnDeleteRecord.Size = new System.Drawing.Size(75, 23);
+            this.btnDeleteRecord.TabIndex = 16;
+            this.btnDeleteRecord.Text = "Delete";
+            this.btnDeleteRecord.UseVisualStyleBackColor = true;
+            this.btnDeleteRecord.Click += new System.EventHandler(this.btnDeleteRecord_Click);
             // 
-            // dataGridView2
+            // dgvEnrollUsers
             // 
-            this.dataGridView2.ColumnHeadersHeightSizeMode = System.Windows.Forms.DataGridViewColumnHeadersHeightSizeMode.AutoSize;
-            this.dataGridView2.Location = new System.Drawing.Point(12, 56);
-            this.dataGridView2.Name = "dataGridView2";
-            this.dataGridView2.ReadOnly = true;
-            this.dataGridView2.Size = new System.Drawing.Size(373, 588);
-            this.dataGridView2.TabIndex = 41;
-            this.dataGridView2.CellMouseClick += new System.Windows.Forms.DataGridViewCellMouseEventHandler(this.dataGridView2_CellMouseClick);
+            this.dgvEnrollUsers.ColumnHeadersHeightSizeMode = System.Windows.Forms.DataGridViewColumnHeadersHeightSizeMode.AutoSize;
+            this.dgvEnrollUsers.Location = new System.Drawing.Point(12, 56);
+            this.dgvEnrollUsers.Name = "dgvEnrollUsers";
+            this.dgvEnrollUsers.ReadOnly = true;
+            this.dgvEnrollUsers.Size = new System.Drawing.Size(373, 588);
+            this.dgvEnrollUsers.TabIndex = 41;
+            this.dgvEnrollUsers.CellMouseClick += new System.Windows.Forms.DataGridViewCellMouseEventHandler(this.dgvEnrollUsers_CellMouseClick);
             // 
-            // button1
+            // btnClearText
             // 
-            this.button1.Font = new System.Drawing.Font("Times New Roman", 12F, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, ((byte)(0)));
-            this.button1.Location = new System.Drawing.Point(671, 590);
-            this.button1.Name = "button1";
-            this.button1.Size = new System.Drawing.Size(171, 37);
-            this.button1.TabIndex = 42;
-            this.button1.Text = "Clear Text";
-            this.button1.UseVisualStyleBackColor = true;
-            this.button1.Click += new System.EventHandler(this.button1_Click_1);
+            this.btnClearText.Font = new System.Drawing.Font("Times New Roman", 12F, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, ((byte)(0)));
+            this.btnClearText.Location = new System.Drawing.Point(671, 590);
+            this.btnClearText.Name = "btnClearText";
+            this.btnClearText.Size = new System.Drawing.Size(171, 37);
+            this.btnClearText.TabIndex = 42;
+            this.btnClearText.Text = "Clear Text";
+            this.btnClearText.UseVisualStyleBackColor = true;
+            this.btnClearText.Click += new System.EventHandler(this.btnClearText_Click);
             // 
-            // button5
+            // btnChangeUserNo
             // 
-            this.button5.Font = new System.Drawing.Font("Times New Roman", 12F, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, ((byte)(0)));
-            this.button5.Location = new System.Drawing.Point(672, 138);
-            this.button5.Name = "button5";
-            this.button5.Size = new System.Drawing.Size(174, 33);
-            this.button5.TabIndex = 43;
-            this.button5.Text = "Change User No";
-            this.button5.UseVisualStyleBackColor = true;
-            this.button5.Click += new System.EventHandler(this.button5_Click);
+            this.btnChangeUserNo.Font = new System.Drawing.Font("Times New Roman", 12F, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, ((byte)(0)));
+            this.btnChangeUserNo.Location = new System.Drawing.Point(672, 138);
+            this.btnChangeUserNo.Name = "btnChangeUserNo";
+            this.btnChangeUserNo.Size = new System.Drawing.Size(174, 33);
+            this.btnChangeUserNo.TabIndex = 43;
+            this.btnChangeUserNo.Text = "Change User No";
+            this.btnChangeUserNo.UseVisualStyleBackColor = true;
+            this.btnChangeUserNo.Click += new System.EventHandler(this.btnChangeUserNo_Click);
             // 
             // frmEnroll
             // 
             this.AutoScaleDimensions = new System.Drawing.SizeF(6F, 13F);
             this.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font;
             this.ClientSize = new System.Drawing.Size(863, 662);
-            this.Controls.Add(this.button5);
-            this.Controls.Add(this.button1);
-            this.Controls.Add(this.dataGridView2);
+            this.Controls.Add(this.btnChangeUserNo);
+            this.Controls.Add(this.btnClearText);
+            this.Controls.Add(this.dgvEnrollUsers);
             this.Controls.Add(this.panel1);
             this.Controls.Add(this.btnDeleteDB);
-            this.Controls.Add(this.btnalllData);
+            this.Controls.Add(this.btnClearAllData);
             this.Controls.Add(this.btnEmptyEnroll);
             this.Controls.Add(this.btnModifyPrifilege);
             this.Controls.Add(this.btnGetEnrollInfo);
@@ -1505,7 +1501,7 @@ namespace SFC3KCSharpSample
             this.FormClosing += new System.Windows.Forms.FormClosingEventHandler(this.frmEnroll_FormClosing);
             this.Load += new System.EventHandler(this.frmEnroll_Load);
             this.panel1.ResumeLayout(false);
-            ((System.ComponentModel.ISupportInitialize)(this.dataGridView2)).EndInit();
+            ((System.ComponentModel.ISupportInitialize)(this.dgvEnrollUsers)).EndInit();
             this.ResumeLayout(false);
             this.PerformLayout();
         }
@@ -1537,18 +1533,18 @@ namespace SFC3KCSharpSample
         private System.Windows.Forms.Button btnSetAllEnrollData;
         private System.Windows.Forms.Button btnGetAllEnrollData;
         private System.Windows.Forms.Button btnSetUsername;
-        private System.Windows.Forms.Button btnalllData;
+        private System.Windows.Forms.Button btnClearAllData;
         private System.Windows.Forms.Button btnEmptyEnroll;
         private System.Windows.Forms.Button btnModifyPrifilege;
         private System.Windows.Forms.Button btnGetEnrollInfo;
         private System.Windows.Forms.Button btnExit;
         private System.Windows.Forms.Button btnDeleteDB;
         private System.Windows.Forms.Panel panel1;
-        private System.Windows.Forms.Button button2;
-        private System.Windows.Forms.Button button3;
-        private System.Windows.Forms.DataGridView dataGridView2;
-        private System.Windows.Forms.Button button4;
-        private System.Windows.Forms.Button button1;
-        private System.Windows.Forms.Button button5;
+        private System.Windows.Forms.Button btnRefresh;
+        private System.Windows.Forms.Button btnDeleteRecord;
+        private System.Windows.Forms.DataGridView dgvEnrollUsers;
+        private System.Windows.Forms.Button btnMoveToMyDB;
+        private System.Windows.Forms.Button btnClearText;
+        private System.Windows.Forms.Button btnChangeUserNo;
     }
 }

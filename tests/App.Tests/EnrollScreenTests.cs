@@ -67,8 +67,8 @@ namespace App.Tests
         /// <summary>A click on a grid row (-1: the header), as the grid raises it.</summary>
         private void ClickGrid(int row)
         {
-            form.GetType().GetMethod("dataGridView2_CellMouseClick", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance)
-                .Invoke(form, new object[] { Get<DataGridView>("dataGridView2"), new DataGridViewCellMouseEventArgs(0, row, 0, 0, new MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0)) });
+            form.GetType().GetMethod("dgvEnrollUsers_CellMouseClick", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance)
+                .Invoke(form, new object[] { Get<DataGridView>("dgvEnrollUsers"), new DataGridViewCellMouseEventArgs(0, row, 0, 0, new MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0)) });
         }
 
         private DataRow Row(int n)
@@ -87,7 +87,7 @@ namespace App.Tests
             Assert.Equal(1234, OnTerminal(3).dwCardData[0]);
             Assert.Null(Row(3));
 
-            Click(form, "button1_Click_1");
+            Click(form, "btnClearText_Click");
             Number(3);
             Click(form, "btnGetEnrollData_Click");
             Assert.True(Get<CheckBox>("chkCard").Checked);
@@ -123,7 +123,7 @@ namespace App.Tests
             Assert.Equal(0, OnTerminal(5).dwValidCard);
 
             // nothing checked deletes the user, once confirmed
-            Click(form, "button1_Click_1");
+            Click(form, "btnClearText_Click");
             Number(3);
             foreach (string box in new[] { "txtTempId", "txtCard0", "txtCard1" }) Get<TextBox>(box).Text = "0";
             using (new Answerer(new[] { "No" })) Click(form, "btnSetEnrollData_Click");
@@ -199,7 +199,7 @@ namespace App.Tests
         [Fact]
         public void EmptyAndClearAllOnlyWhenConfirmed()
         {
-            foreach (string handler in new[] { "btnEmptyEnroll_Click", "btnalllData_Click" })
+            foreach (string handler in new[] { "btnEmptyEnroll_Click", "btnClearAllData_Click" })
             {
                 Enroll(1, Card(11));
                 using (var no = new Answerer(new[] { "No" }))
@@ -220,8 +220,8 @@ namespace App.Tests
             Enroll(1, Card(11));
             Enroll(2, Card(22));
             Click(form, "btnGetAllEnrollData_Click");
-            Click(form, "button2_Click");
-            DataGridView grid = Get<DataGridView>("dataGridView2");
+            Click(form, "btnRefresh_Click");
+            DataGridView grid = Get<DataGridView>("dgvEnrollUsers");
             Assert.Equal(2, ((DataTable)grid.DataSource).Rows.Count);
             int row = grid.Rows.Cast<DataGridViewRow>().First(r => Convert.ToInt32(r.Cells[0].Value) == 2).Index;
             ClickGrid(row);
@@ -234,7 +234,7 @@ namespace App.Tests
 
             Get<TextBox>("txtCard0").Text = "5";
             Get<CheckBox>("chkManager").Checked = true;
-            Click(form, "button1_Click_1");
+            Click(form, "btnClearText_Click");
             Assert.Equal("", Get<TextBox>("txtCard0").Text);
             Assert.False(Get<CheckBox>("chkManager").Checked);
 
@@ -254,23 +254,23 @@ namespace App.Tests
 
             using (var answers = new Answerer(new[] { "Yes" }, new[] { "OK", "4" }))
             {
-                Click(form, "button5_Click");
+                Click(form, "btnChangeUserNo_Click");
                 Assert.Equal(new[] { "Confirm", "New User Id " }, answers.Seen);
             }
             Assert.Equal("new user id already exist Duplicate No", Message);
             Assert.Equal(33, OnTerminal(3).dwCardData[0]);
 
-            using (new Answerer(new[] { "Yes" }, new[] { "OK", "7" })) Click(form, "button5_Click");
+            using (new Answerer(new[] { "Yes" }, new[] { "OK", "7" })) Click(form, "btnChangeUserNo_Click");
             Assert.Equal(0, OnTerminal(3).dwValidCard);
             Assert.Equal(33, OnTerminal(7).dwCardData[0]);
             Assert.Null(Row(3));
             Assert.NotNull(Row(7));
             Assert.Equal("7", Get<TextBox>("txtEnrollNum").Text);
 
-            DataGridView grid = Get<DataGridView>("dataGridView2");
+            DataGridView grid = Get<DataGridView>("dgvEnrollUsers");
             int row = grid.Rows.Cast<DataGridViewRow>().First(r => Convert.ToInt32(r.Cells[0].Value) == 7).Index;
             ClickGrid(row);
-            using (new Answerer(new[] { "OK" })) Click(form, "button3_Click");
+            using (new Answerer(new[] { "OK" })) Click(form, "btnDeleteRecord_Click");
             Assert.Null(Row(7));
             Assert.NotNull(Row(4));
             Assert.Equal(33, OnTerminal(7).dwCardData[0]);
@@ -286,7 +286,7 @@ namespace App.Tests
             string hex12 = BitConverter.ToString(Card(122).Serialize()).Replace("-", "");
             Assert.True(t.Exec_S("insert into tblEnroll1 values (11, X'" + hex11 + "'); insert into tblEnroll1 values (12, X'" + hex12 + "')"));
 
-            using (new Answerer(new[] { "OK" })) Click(form, "button4_Click");
+            using (new Answerer(new[] { "OK" })) Click(form, "btnMoveToMyDB_Click");
             Assert.Equal(2, t.DCount("KJ_tblEnroll", ""));
             Assert.Equal("111", Row(11)["txtCard0"]);
             Assert.Equal(Card(111).Serialize(), (byte[])Row(11)["EnrollData"]);
