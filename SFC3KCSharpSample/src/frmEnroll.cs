@@ -352,7 +352,7 @@ namespace SFC3KCSharpSample
                     (chkManager.Checked) ? 1 : 0);
                 lblMessage.Text = Program.GetErrorString();
                 // The local manager flag follows the checkbox whatever the device call returned.
-                CommonClass.T11.Exec_S("Update [KJ_tblEnroll] Set [chkManager]=" + CommonClass.booleanTOSQLstring(CommonClass.T11.AsBooleanF(chkManager.Checked)) + " where EnrollNumber= " + nEnrollNumber.ToString());
+                CommonClass.T11.Exec_S("Update [KJ_tblEnroll] Set [chkManager]=" + CommonClass.booleanTOSQLstring(chkManager.Checked) + " where EnrollNumber= " + nEnrollNumber.ToString());
                 bResult = Program.EnableDevice(true);
             }
         }
@@ -687,16 +687,16 @@ namespace SFC3KCSharpSample
             con.Open();
             cmd.Parameters.AddWithValue("@EnrollNumber", enUser.EnrollNumber);
             cmd.Parameters.AddWithValue("@EnrollNum", CommonClass.T11.AsstringF(enUser.EnrollNum));
-            cmd.Parameters.AddWithValue("@chkTempId", CommonClass.booleanTOSQLstring(CommonClass.T11.AsBooleanF(enUser.chkTempId)));
+            cmd.Parameters.AddWithValue("@chkTempId", CommonClass.booleanTOSQLstring(enUser.chkTempId));
             cmd.Parameters.AddWithValue("@txtTempId", CommonClass.T11.AsstringF(enUser.txtTempId));
             cmd.Parameters.AddWithValue("@txtUserName", CommonClass.T11.AsstringF(enUser.txtUserName));
-            cmd.Parameters.AddWithValue("@chkFinger1", CommonClass.booleanTOSQLstring(CommonClass.T11.AsBooleanF(enUser.chkFinger1)));
+            cmd.Parameters.AddWithValue("@chkFinger1", CommonClass.booleanTOSQLstring(enUser.chkFinger1));
             cmd.Parameters.AddWithValue("@lstFinger1", CommonClass.T11.AsstringF(enUser.lstFinger1));
-            cmd.Parameters.AddWithValue("@chkFinger2", CommonClass.booleanTOSQLstring(CommonClass.T11.AsBooleanF(enUser.chkFinger2)));
+            cmd.Parameters.AddWithValue("@chkFinger2", CommonClass.booleanTOSQLstring(enUser.chkFinger2));
             cmd.Parameters.AddWithValue("@lstFinger2", CommonClass.T11.AsstringF(enUser.lstFinger2));
 
-            cmd.Parameters.AddWithValue("@chkManager", CommonClass.booleanTOSQLstring(CommonClass.T11.AsBooleanF(enUser.chkManager)));
-            cmd.Parameters.AddWithValue("@chkCard", CommonClass.booleanTOSQLstring(CommonClass.T11.AsBooleanF(enUser.chkCard)));
+            cmd.Parameters.AddWithValue("@chkManager", CommonClass.booleanTOSQLstring(enUser.chkManager));
+            cmd.Parameters.AddWithValue("@chkCard", CommonClass.booleanTOSQLstring(enUser.chkCard));
             cmd.Parameters.AddWithValue("@txtCard0", CommonClass.T11.AsstringF(enUser.txtCard0));
             cmd.Parameters.AddWithValue("@txtCard1", CommonClass.T11.AsstringF(enUser.txtCard1));
 
@@ -714,16 +714,16 @@ namespace SFC3KCSharpSample
             con.Open();
             cmd.Parameters.AddWithValue("@EnrollNumber", enUser.EnrollNumber);
             cmd.Parameters.AddWithValue("@EnrollNum", CommonClass.T11.AsstringF(enUser.EnrollNum));
-            cmd.Parameters.AddWithValue("@chkTempId", CommonClass.booleanTOSQLstring(CommonClass.T11.AsBooleanF(enUser.chkTempId)));
+            cmd.Parameters.AddWithValue("@chkTempId", CommonClass.booleanTOSQLstring(enUser.chkTempId));
             cmd.Parameters.AddWithValue("@txtTempId", CommonClass.T11.AsstringF(enUser.txtTempId));
             cmd.Parameters.AddWithValue("@txtUserName", CommonClass.T11.AsstringF(enUser.txtUserName));
-            cmd.Parameters.AddWithValue("@chkFinger1", CommonClass.booleanTOSQLstring(CommonClass.T11.AsBooleanF(enUser.chkFinger1)));
+            cmd.Parameters.AddWithValue("@chkFinger1", CommonClass.booleanTOSQLstring(enUser.chkFinger1));
             cmd.Parameters.AddWithValue("@lstFinger1", CommonClass.T11.AsstringF(enUser.lstFinger1));
-            cmd.Parameters.AddWithValue("@chkFinger2", CommonClass.booleanTOSQLstring(CommonClass.T11.AsBooleanF(enUser.chkFinger2)));
+            cmd.Parameters.AddWithValue("@chkFinger2", CommonClass.booleanTOSQLstring(enUser.chkFinger2));
             cmd.Parameters.AddWithValue("@lstFinger2", CommonClass.T11.AsstringF(enUser.lstFinger2));
 
-            cmd.Parameters.AddWithValue("@chkManager", CommonClass.booleanTOSQLstring(CommonClass.T11.AsBooleanF(enUser.chkManager)));
-            cmd.Parameters.AddWithValue("@chkCard", CommonClass.booleanTOSQLstring(CommonClass.T11.AsBooleanF(enUser.chkCard)));
+            cmd.Parameters.AddWithValue("@chkManager", CommonClass.booleanTOSQLstring(enUser.chkManager));
+            cmd.Parameters.AddWithValue("@chkCard", CommonClass.booleanTOSQLstring(enUser.chkCard));
             cmd.Parameters.AddWithValue("@txtCard0", CommonClass.T11.AsstringF(enUser.txtCard0));
             cmd.Parameters.AddWithValue("@txtCard1", CommonClass.T11.AsstringF(enUser.txtCard1));
 
