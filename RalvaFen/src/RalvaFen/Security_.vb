@@ -257,7 +257,6 @@ Namespace RalvaFen
             Dim dT As DataTable
             Dim emp As DataRow
             Dim sTmp As String
-            Dim i As Integer
             GetFirmFullchildCRI = ""
             Try
 
@@ -266,7 +265,6 @@ Namespace RalvaFen
                 If dT Is Nothing Then
                     Exit Function
                 End If
-                i = 0
                 GetFirmFullchildCRI = T11.CurrToStr(Firm_id)
                 For Each emp In dT.Rows()
                     sTmp = GetFirmFullchildCRI(T11.AscurrencyF(emp.Item("Firm_id")))
@@ -326,9 +324,7 @@ Namespace RalvaFen
 
             If tblSetting.Rows.Count > 0 Then
                 If rFound.Length > 0 Then
-                    Dim readS As String
-                    readS = rFound(0).Item("Setting_value").ToString
-                    Return readS
+                    Return rFound(0).Item("Setting_value").ToString
                 Else : SaveSetting(Setting_id, SettingName, PDefault)
                 End If
             Else
@@ -574,8 +570,8 @@ Namespace RalvaFen
             For i = 0 To ScreenSec.Length - 1
                 R = rDatasetFC.Tables(0).NewRow
                 R.Item("User_id") = pUser_Id
-                R.Item("Sec_ID") = T11.AsIntegerF(T11.GetNextID("secwebUsersList", "Sec_ID", " [User_id] = " & _
-                                                                T11.IntToStr(pUser_Id)))
+                R.Item("Sec_ID") = T11.GetNextID("secwebUsersList", "Sec_ID", " [User_id] = " & _
+                                                  T11.IntToStr(pUser_Id))
                 R.Item("wFeatures") = T11.EncryptStr("1,1,1,1")
                 R.Item("Sec_name") = ScreenSec(i).ScreenKey
                 rDatasetFC.Tables(0).Rows.Add(R)
@@ -741,8 +737,8 @@ Namespace RalvaFen
             R.PrimaryEmail = T11.DecryptStr(T11.AsstringF(dR.Item("PrimaryEmail")))
             R.SeconderyEmail = T11.DecryptStr(T11.AsstringF(dR.Item("SeconderyEmail")))
             R.Email2 = T11.DecryptStr(T11.AsstringF(dR.Item("Email2")))
-            R.Email3 = T11.Asstring(T11.DecryptStr(T11.AsstringF(dR.Item("Email3"))))
-            R.Features = T11.Asstring(T11.DecryptStr(T11.Asstring(dR.Item("WFeatures"))))
+            R.Email3 = T11.DecryptStr(T11.AsstringF(dR.Item("Email3")))
+            R.Features = T11.DecryptStr(T11.Asstring(dR.Item("WFeatures")))
             R.Expired = T11.AsBooleanF(dR.Item("Expired"))
             R.Expire_date = T11.AsIntegerF(dR.Item("Expire_date"))
             R.Expires = T11.AsBooleanF(dR.Item("Expires"))

@@ -43,7 +43,7 @@ Public Class IniFile
     ''' </summary>
     Public Function IniReadValue(Section As String, Key As String) As String
         Dim sb As New StringBuilder(5000)
-        Dim i As Integer = GetPrivateProfileString(Section, Key, "", sb, 5000, path)
+        GetPrivateProfileString(Section, Key, "", sb, 5000, path)
         Return sb.ToString
     End Function
 
