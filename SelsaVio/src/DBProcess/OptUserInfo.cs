@@ -85,7 +85,6 @@ namespace SelsaVio.DBProcess
                     userInfo.UserName = CommonClass.T11.AsstringF(dr["UserName"]);
                     userInfo.Passwd = CommonClass.T11.AsstringF(dr["Passwd"]);
                     userInfo.IDCard = CommonClass.T11.AsstringF(dr["IDCard"]);
-                    userInfo.IDCard = CommonClass.T11.AsstringF(dr["IDCard"]);
                     userInfo.Grp = CommonClass.T11.AsstringF(dr["Grp"]);
                     userInfo.TZ = CommonClass.T11.AsstringF(dr["TZ"]);
                     userInfo.Pri = CommonClass.T11.AsstringF(dr["Pri"]);
@@ -126,7 +125,6 @@ namespace SelsaVio.DBProcess
                     userInfo.UserName = CommonClass.T11.AsstringF(dr["UserName"]);
                     userInfo.Passwd = CommonClass.T11.AsstringF(dr["Passwd"]);
                     userInfo.IDCard =CommonClass.T11.AsstringF( dr["IDCard"]);
-                    userInfo.IDCard =CommonClass.T11.AsstringF( dr["IDCard"]);
                     userInfo.Grp =CommonClass.T11.AsstringF( dr["Grp"]);
                     userInfo.TZ =CommonClass.T11.AsstringF( dr["TZ"]);
                     userInfo.Pri =CommonClass.T11.AsstringF( dr["Pri"]);
@@ -157,7 +155,6 @@ namespace SelsaVio.DBProcess
                     userInfo.PIN =CommonClass.T11.AsstringF( dr["PIN"]);
                     userInfo.UserName = CommonClass.T11.AsstringF(dr["UserName"]);
                     userInfo.Passwd =CommonClass.T11.AsstringF( dr["Passwd"]);
-                    userInfo.IDCard =CommonClass.T11.AsstringF( dr["IDCard"]);
                     userInfo.IDCard =CommonClass.T11.AsstringF( dr["IDCard"]);
                     userInfo.Grp =CommonClass.T11.AsstringF( dr["Grp"]);
                     userInfo.TZ =CommonClass.T11.AsstringF( dr["TZ"]);
